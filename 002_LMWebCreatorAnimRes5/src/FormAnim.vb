@@ -79,6 +79,26 @@ Public Class FormAnim
         Me.Close()
     End Sub
 
+    Private Sub FormAnim_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        m_anim.GetKernel(m_kernel)
+        OpenFile.m_kernel = m_kernel
+        AddHandler m_anim.VideoTerminate, AddressOf OnVideoTerminate
+        m_title = Me.Text
+        ' FillBranchTab reads chkLoop, so the animation tab is filled before it.
+        FillGeneralTab()
+        FillAnimationTab()
+        FillActionTab()
+        FillBranchTab()
+        SetTitle()
+        m_blnInitDone = True
+    End Sub
+
+    Private Sub FormAnim_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        If butStop.Enabled Then m_anim.StopAnim()
+        If chkPreview.Checked Then m_anim.DestroyPreviewWindow()
+        RemoveHandler m_anim.VideoTerminate, AddressOf OnVideoTerminate
+    End Sub
+
 
     Private Sub FillActionTab()
         Dim Event_list() As String, Event_desc() As String

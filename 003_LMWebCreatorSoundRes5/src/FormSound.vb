@@ -50,6 +50,24 @@ Public Class FormSound
         Me.Close()
     End Sub
 
+    Private Sub FormSound_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        m_sound.GetKernel(m_kernel)
+        OpenFile.m_kernel = m_kernel
+        AddHandler m_sound.SoundTerminate, AddressOf OnSoundTerminate
+        m_title = Me.Text
+        FillGeneralTab()
+        FillSoundTab()
+        FillActionTab()
+        FillBranchTab()
+        SetTitle()
+        m_blnInitDone = True
+    End Sub
+
+    Private Sub FormSound_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        If butStop.Enabled Then m_sound.StopSound()
+        RemoveHandler m_sound.SoundTerminate, AddressOf OnSoundTerminate
+    End Sub
+
     Private Sub FillGeneralTab()
         Dim offx As Long
         Dim offy As Long
