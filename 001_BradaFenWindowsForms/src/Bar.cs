@@ -345,8 +345,8 @@ namespace BradaFen.Windows.Forms {
 						if(container != null) {
 							if(container.Control.Dock == this.DockStyle) {
 								if(container.BarControls.Count == 0) return null;
-								if(container.BarControls[0].Bar.DockOrder == this.DockOrder) {
-									if(container.BarControls[0].Bar.Fixed || !container.BarControls[0].Bar.Moveable) return null;
+								if(((BarControl)container.BarControls[0]).Bar.DockOrder == this.DockOrder) {
+									if(((BarControl)container.BarControls[0]).Bar.Fixed || !((BarControl)container.BarControls[0]).Bar.Moveable) return null;
 									return container.Control;
 								}
 							}
@@ -379,7 +379,7 @@ namespace BradaFen.Windows.Forms {
 							if(container.Control.Dock == this.DockStyle) {
 								// The first container on this edge with order not above ours wins;
 								// an empty container is remembered as a fallback only.
-								if(container.BarControls.Count == 0) surrogate = control; else if(container.BarControls[0].Bar.DockOrder <= this.DockOrder) return container.Control;
+								if(container.BarControls.Count == 0) surrogate = control; else if(((BarControl)container.BarControls[0]).Bar.DockOrder <= this.DockOrder) return container.Control;
 							}
 						}
 					}
@@ -409,10 +409,10 @@ namespace BradaFen.Windows.Forms {
 						if(container != null) {
 							if(container.Control.Dock == this.DockStyle) {
 								if(container.BarControls.Count == 0) return null;
-								if(container.BarControls[0].Bar.DockOrder > this.DockOrder) return container.Control;
+								if(((BarControl)container.BarControls[0]).Bar.DockOrder > this.DockOrder) return container.Control;
 								// An immovable bar is placed before a container with the same
 								// order, since its own order is always 0.
-								if(!Moveable && container.BarControls[0].Bar.DockOrder == DockOrder) return container.Control;
+								if(!Moveable && ((BarControl)container.BarControls[0]).Bar.DockOrder == DockOrder) return container.Control;
 							}
 						}
 					} 
@@ -432,7 +432,7 @@ namespace BradaFen.Windows.Forms {
 		private void UpdateDockOrder() {
 			if(dockOn != null) {
 				// Joining a container takes the order of that container's first bar.
-				dockOrder = ((DockedBarContainerControl)dockOn).BarControls[0].Bar.DockOrder;
+				dockOrder = ((BarControl)((DockedBarContainerControl)dockOn).BarControls[0]).Bar.DockOrder;
 				return;
 			}
 			dockOrder = 0;

@@ -918,7 +918,7 @@ namespace BradaFen.Windows.Forms
 						Control dragControl = Bar.DragControl;
 						if (dragControl != null && dragControl.Parent != this)
 							dragControl = null;
-						// Trailing left-aligned controls are hidden first. RightAlignControls
+						// Trailing right-aligned controls are hidden first. RightAlignControls
 						// later places them at the row end and shows them again.
 						HideRightAlignedControls();
 						if (this.BarItemsLayout == BarItemsLayout.Horizontal)
@@ -1159,8 +1159,8 @@ namespace BradaFen.Windows.Forms
 
 		public event EventHandler ItemsRelayouted;
 		/// <summary>
-		/// Walks backward from the last control and hides the trailing left-aligned run. It stops
-		/// at the drag handle or at the first control that is not left-aligned.
+		/// Walks backward from the last control and hides the trailing right-aligned run. It stops
+		/// at the drag handle or at the first control that is not right-aligned.
 		/// </summary>
 		void HideRightAlignedControls()
 		{
@@ -1173,7 +1173,7 @@ namespace BradaFen.Windows.Forms
 				if (ctrl == dragControl)
 					return;
 				CoolBarsControlBase cbc = ctrl as CoolBarsControlBase;
-				if (cbc != null && cbc.ControlAlign != ControlAlign.Left)
+				if (cbc != null && cbc.ControlAlign != ControlAlign.Right)
 					return;
 				ctrl.Visible = false;
 			}
@@ -1200,7 +1200,7 @@ namespace BradaFen.Windows.Forms
 					if (ctrl == dragControl)
 						return;
 					CoolBarsControlBase cbc = ctrl as CoolBarsControlBase;
-					if (cbc != null && cbc.ControlAlign != ControlAlign.Left)
+					if (cbc != null && cbc.ControlAlign != ControlAlign.Right)
 						return;
 					if (p.Y != ctrl.Top)
 						p = new Point(r.Right, ctrl.Top);
@@ -1218,7 +1218,7 @@ namespace BradaFen.Windows.Forms
 					if (ctrl == dragControl)
 						return;
 					CoolBarsControlBase cbc = ctrl as CoolBarsControlBase;
-					if (cbc != null && cbc.ControlAlign != ControlAlign.Left)
+					if (cbc != null && cbc.ControlAlign != ControlAlign.Right)
 						return;
 					if (p.X != ctrl.Left)
 						p = new Point(ctrl.Left, r.Bottom);

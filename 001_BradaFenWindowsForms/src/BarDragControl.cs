@@ -218,8 +218,8 @@ namespace BradaFen.Windows.Forms
       if(thisBarContainer != null)
       {
         if(thisBarContainer.BarControls.Count == 0 ||
-           thisBarContainer.BarControls[0].Bar.Floating ||
-           thisBarContainer.BarControls[0].Bar.Fixed ||
+           ((BarControl)thisBarContainer.BarControls[0]).Bar.Floating ||
+           ((BarControl)thisBarContainer.BarControls[0]).Bar.Fixed ||
            child == Parent.Parent)
         {
           return null;
@@ -338,15 +338,15 @@ namespace BradaFen.Windows.Forms
       if(bc!=null)
       {
         if(bc.BarControls.Count == 0 ||
-           bc.BarControls[0].Bar.Floating ||
-           ! bc.BarControls[0].Bar.Moveable) 
+           ((BarControl)bc.BarControls[0]).Bar.Floating ||
+           ! ((BarControl)bc.BarControls[0]).Bar.Moveable) 
         {
           return null;
         }
 
         // If either bar is fixed, they cannot share, so the bar is linked before the target with
         // the target's dock style.
-        if(bc.BarControls[0].Bar.Fixed || Bar.Fixed)
+        if(((BarControl)bc.BarControls[0]).Bar.Fixed || Bar.Fixed)
         {
           da.dockStyle = bc.Control.Dock;
           da.dockBefore = bc.Control;

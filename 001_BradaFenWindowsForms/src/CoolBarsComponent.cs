@@ -112,7 +112,9 @@ namespace BradaFen.Windows.Forms
 			}
 			set
 			{
+				if(uivisible == value) return;
 				uivisible = value;
+				RaisePropertyChanged(typeof(ICoolBarsItem).GetProperty("UIVisible"));
 			}
 		}
 

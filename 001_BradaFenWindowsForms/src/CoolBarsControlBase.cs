@@ -31,9 +31,10 @@ namespace BradaFen.Windows.Forms
             OnActivateUIHandler = new ActivateUIEventHandler(OnActivateUIEvent);
 			CoolBarsCore.ActivateUI += OnActivateUIHandler;
 
-			// Bars are left out of the tab order; keyboard movement between items goes through
-			// OnKeystroke instead.
+			// Bars are left out of the tab order and never take the focus; keyboard movement
+			// between items goes through OnKeystroke instead.
 			TabStop = false;
+			SetStyle(ControlStyles.Selectable, false);
 		}
 
 		protected override void Dispose( bool disposing )
@@ -225,6 +226,18 @@ namespace BradaFen.Windows.Forms
 
 			return true;
 		}
+
+		/// <summary>
+		/// Ends the running UI action: the input focus is dropped, which closes the popups. True
+		/// when there was one.
+		/// </summary>
+		public virtual bool CancelUIAction()
+		{
+			if (BarManager == null || BarManager.InputFocus == null)
+				return false;
+			BarManager.InputFocus = null;
+			return true;
+		}
 		ActivateUIEventHandler OnActivateUIHandler;
 		EventHandler UIChainChangedHandler;
 		protected virtual CoolBarsControlBase PrevInUIChain {get {return Parent as CoolBarsControlBase;}}
@@ -354,7 +367,7 @@ namespace BradaFen.Windows.Forms
 
             // Keys map to the bar's layout. In a horizontal bar, Right and Left move between items
             // and Down and Up open or leave sub-menus. A vertical bar swaps the axes.
-            if (mainBar.BarItemsLayout == BarAlign.Horizontal)
+            if (mainBar.BarItemsLayout == BarItemsLayout.Horizontal)
             {
                 next = new IntPtr(VK_RIGHT);
                 prev = new IntPtr(VK_LEFT);
@@ -396,7 +409,7 @@ namespace BradaFen.Windows.Forms
                     }
                     mainBar = (BarControl)parent;
                     ctrl = (BarItemControl)lastParent;
-                    if (mainBar.BarItemsLayout == BarAlign.Horizontal)
+                    if (mainBar.BarItemsLayout == BarItemsLayout.Horizontal)
                     {
                         next = new IntPtr(VK_RIGHT);
                         prev = new IntPtr(VK_LEFT);

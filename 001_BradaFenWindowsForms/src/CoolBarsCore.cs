@@ -169,6 +169,10 @@ namespace BradaFen.Windows.Forms
 		{
 			private WINAPI.POINT prevPoint;
 			private IInputHandler prev;
+			public MouseHook()
+				:base(DefaultManager, WINAPI.WindowsHook.WH_MOUSE, true)
+			{
+			}
 			protected override IntPtr OnCall(IntPtr nCode, IntPtr wParam, IntPtr lParam)
 			{
 				if(nCode == WINAPI.WindowsHook.HC_ACTION)
@@ -639,7 +643,7 @@ namespace BradaFen.Windows.Forms
 		}
 		private void OnItemsCollectionAltered(object collection, CollectionAlteredAction action, object item)
 		{
-			if(action == CollectionAlteredAction.Added && ItemCreated != null)
+			if(action == CollectionAlteredAction.ItemAdded && ItemCreated != null)
 				ItemCreated(this, (ICoolBarsItem)item);
 		}
 

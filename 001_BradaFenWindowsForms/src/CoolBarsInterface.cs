@@ -11,7 +11,8 @@ namespace BradaFen.Windows.Forms {
 	#region enum BarItemsLayout enum ControlAlign enum SnapshotRestoreStep
 	public enum BarItemsLayout {
 		Horizontal,
-		Vertical
+		Vertical,
+		Horisontal = Horizontal
 	}
 
 	public enum ControlAlign {
@@ -27,7 +28,9 @@ namespace BradaFen.Windows.Forms {
 		Init,
 		Values,
 		References,
-		Runtime
+		Runtime,
+		Reset = Init,
+		Clearance = Init
 	}
 	#endregion
 
@@ -768,6 +771,24 @@ namespace BradaFen.Windows.Forms {
 	#region interface IDesignTimeSupport
 	internal interface IDesignTimeSupport {
 		void DoContext( Point p );
+	}
+	#endregion
+
+	#region interface IUIInfrastructureSupport, IMergedItem (internal)
+	/// <summary>
+	/// Controls that serve the bars themselves (grips, customize buttons, MDI buttons) rather than
+	/// show a command: no drop target, no customizing.
+	/// </summary>
+	internal interface IUIInfrastructureSupport {
+		ICoolBarsUIItem CoolBarsItem { get; }
+		bool CanControlUIChain { get; }
+		object DesignTimeComponent { get; }
+	}
+
+	/// <summary>
+	/// Items merged into the main menu from the active MDI child, removed again when it changes.
+	/// </summary>
+	internal interface IMergedItem {
 	}
 	#endregion
 

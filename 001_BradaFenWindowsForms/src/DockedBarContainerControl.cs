@@ -6,7 +6,7 @@ namespace BradaFen.Windows.Forms
 	using System.ComponentModel;
 	using System.Collections;
 	using System.Reflection;
-	using BradaFen.Windows.Forms.Collections;
+	using BradaFen.Collections;
 
 	[ToolboxItem(false)]
 	internal partial class DockedBarContainerControl : System.Windows.Forms.Control, IBarContainer
@@ -307,6 +307,128 @@ namespace BradaFen.Windows.Forms
 			if((Parent as Form).WindowState == FormWindowState.Minimized)
 				return;
 			((IBarContainer)this).LayoutBars();
+		}
+
+		private bool inLayoutBars = false;
+
+		/// <summary>
+		/// Lays the bars out in rows (columns on the left and right edges). A bar joins the row its
+		/// DockPoint lies in, keeps its place among the controls (see UpdateBarOrder) and starts at
+		/// its DockPoint when there is room; a fixed bar takes a row of its own and the full length.
+		/// Bars that do not fit give up length, the least dominant first, down to their minimum.
+		/// The container takes the thickness of its rows.
+		/// </summary>
+		void IBarContainer.LayoutBars()
+		{
+			if(inLayoutBars || Parent == null)
+				return;
+			inLayoutBars = true;
+			try
+			{
+				bool horizontal = Dock != DockStyle.Left && Dock != DockStyle.Right;
+				int length = horizontal ? Width - NonBarItemsSize.Width : Height - NonBarItemsTopMargin - NonBarItemsBottomMargin;
+				ArrayList bars = new ArrayList(), sorted = new ArrayList();
+				foreach(Control control in Controls)
+				{
+					BarControl bar = control as BarControl;
+					if(bar == null)
+						continue;
+					bars.Add(bar);
+					int i = sorted.Count;
+					while(i > 0 && Across(((BarControl)sorted[i - 1]).Bar.DockPoint, horizontal) > Across(bar.Bar.DockPoint, horizontal))
+						i--;
+					sorted.Insert(i, bar);
+				}
+				// A bar lying past the current row's thickness, or a fixed bar, starts a new row.
+				Hashtable rowOf = new Hashtable();
+				int rows = 0, rowTop = 0, rowThickness = 0;
+				bool rowFixed = false;
+				foreach(BarControl bar in sorted)
+				{
+					if(rows == 0 || rowFixed || bar.Bar.Fixed || Across(bar.Bar.DockPoint, horizontal) >= rowTop + rowThickness)
+					{
+						rowTop += rowThickness;
+						rowThickness = 0;
+						rows++;
+					}
+					rowFixed = bar.Bar.Fixed;
+					rowThickness = Math.Max(rowThickness, Across(bar.MaxSize, horizontal));
+					rowOf[bar] = rows - 1;
+				}
+				int across = 0;
+				for(int row = 0; row < rows; row++)
+				{
+					ArrayList rowBars = new ArrayList();
+					foreach(BarControl bar in bars)
+						if((int)rowOf[bar] == row)
+							rowBars.Add(bar);
+					across += LayoutRow(rowBars, across, length, horizontal) + BarsSeparatorHeight;
+				}
+				Size size = bars.Count == 0 ? EmptyBarsBounds : new Size(across - BarsSeparatorHeight + NonBarItemsSize.Width, across - BarsSeparatorHeight + NonBarItemsTopMargin + NonBarItemsBottomMargin);
+				if(horizontal)
+					Height = size.Height;
+				else
+					Width = size.Width;
+			}
+			finally
+			{
+				inLayoutBars = false;
+			}
+		}
+
+		private static int Along(Point p, bool horizontal) { return horizontal ? p.X : p.Y; }
+		private static int Across(Point p, bool horizontal) { return horizontal ? p.Y : p.X; }
+		private static int Along(Size s, bool horizontal) { return horizontal ? s.Width : s.Height; }
+		private static int Across(Size s, bool horizontal) { return horizontal ? s.Height : s.Width; }
+
+		/// <summary>Places the bars of one row and returns the row's thickness.</summary>
+		private int LayoutRow(ArrayList bars, int across, int length, bool horizontal)
+		{
+			int count = bars.Count, total = 0;
+			int[] size = new int[count], pos = new int[count], order = new int[count], domination = new int[count];
+			for(int k = 0; k < count; k++)
+			{
+				BarControl bar = (BarControl)bars[k];
+				size[k] = bar.Bar.Fixed ? length : Along(bar.MaxSize, horizontal);
+				total += size[k];
+				order[k] = k;
+				domination[k] = bar.Bar.LayoutDomination;
+			}
+			Array.Sort(domination, order);
+			foreach(int k in order)
+			{
+				if(total <= length)
+					break;
+				BarControl bar = (BarControl)bars[k];
+				int give = Math.Min(total - length, size[k] - Math.Max(Along(bar.MinSize, horizontal), horizontal ? MinimumBarWidth : MinimumBarHeight));
+				if(give > 0)
+				{
+					size[k] -= give;
+					total -= give;
+				}
+			}
+			int cursor = 0;
+			for(int k = 0; k < count; k++)
+			{
+				pos[k] = Math.Max(cursor, Along(((BarControl)bars[k]).Bar.DockPoint, horizontal));
+				cursor = pos[k] + size[k];
+			}
+			for(int k = count - 1, limit = length; k >= 0; limit = pos[k--])
+				pos[k] = Math.Min(pos[k], limit - size[k]);
+			int thickness = 0;
+			cursor = 0;
+			for(int k = 0; k < count; k++)
+			{
+				BarControl bar = (BarControl)bars[k];
+				pos[k] = Math.Max(pos[k], cursor);
+				cursor = pos[k] + size[k];
+				int depth = Across(bar.MaxSize, horizontal);
+				bar.Bounds = horizontal ? new Rectangle(NonBarItemsLeftMargin + pos[k], NonBarItemsTopMargin + across, size[k], depth)
+					: new Rectangle(NonBarItemsLeftMargin + across, NonBarItemsTopMargin + pos[k], depth, size[k]);
+				bar.LayoutItems();
+				thickness = Math.Max(thickness, Across(bar.Size, horizontal));
+			}
+			return thickness;
 		}
 
 		private int BarsSeparatorWidth{get{return 0;}}

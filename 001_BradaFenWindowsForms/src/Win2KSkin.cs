@@ -501,10 +501,11 @@ namespace BradaFen.Windows.Forms
                 {
                     if (shortcutText == null)
                     {
-                        // Shortcut text is laid out right-to-left so that it lines up against the
+                        // Shortcut text is aligned far so that it lines up against the
                         // right edge of the item. Hide strips any "&" without underlining, since
                         // shortcuts carry no accelerators.
-                        shortcutText = new StringFormat(StringFormatFlags.LineLimit | StringFormatFlags.DirectionRightToLeft);
+                        shortcutText = new StringFormat(StringFormatFlags.LineLimit);
+                        shortcutText.Alignment = StringAlignment.Far;
                         shortcutText.HotkeyPrefix = System.Drawing.Text.HotkeyPrefix.Hide;
                         shortcutText.LineAlignment = StringAlignment.Near;
                     }

@@ -869,7 +869,7 @@ namespace BradaFen.Windows.Forms
 				}
 			}
 			/// <summary>
-			/// Right-to-left direction lays out shortcut text from the right edge. The hotkey
+			/// Far alignment lays out shortcut text from the right edge. The hotkey
 			/// prefix is hidden, so an '&amp;' in a shortcut is not drawn as an underline.
 			/// </summary>
 			public static StringFormat ShortcutText
@@ -879,7 +879,8 @@ namespace BradaFen.Windows.Forms
 					if (shortcutText == null)
 					{
 						shortcutText = 
-							new StringFormat(StringFormatFlags.LineLimit | StringFormatFlags.DirectionRightToLeft);
+							new StringFormat(StringFormatFlags.LineLimit);
+						shortcutText.Alignment = StringAlignment.Far;
 						shortcutText.HotkeyPrefix = System.Drawing.Text.HotkeyPrefix.Hide;
 						shortcutText.LineAlignment = StringAlignment.Near;
 					}
@@ -1148,7 +1149,7 @@ namespace BradaFen.Windows.Forms
 				{
 					return new Size(SystemInformation.MenuHeight, SystemInformation.MenuHeight);
 				}
-				if (barControl.BarItemsLayout == Layout.Horizontal)
+				if (barControl.BarItemsLayout == BarItemsLayout.Horizontal)
 				{
 					return new Size(26, SystemInformation.MenuHeight);
 				}
@@ -1279,7 +1280,7 @@ namespace BradaFen.Windows.Forms
 				if (barControl == null)
 					return basic_;
 
-				if (barControl.BarItemsLayout == Layout.Horizontal)
+				if (barControl.BarItemsLayout == BarItemsLayout.Horizontal)
 				{
 					return new Size(basic_.Width, Math.Max(basic_.Height, 24));
 				}

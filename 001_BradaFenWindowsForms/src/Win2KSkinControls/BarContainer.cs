@@ -230,13 +230,13 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 				// Caption, header, container. Hiding the first bar must take it out of
 				// BarControls, or this loop never ends.
 				for (IBarContainer container = (IBarContainer)Parent.Parent.Parent; container.BarControls.Count > 0; ) {
-					container.BarControls[0].Bar.Visible = false;
+					((BarControl)container.BarControls[0]).Bar.Visible = false;
 				}
 			}
 
 			protected override void Dispose(bool disposing) {
 				if (disposing && (object)this.BarItem != null) {
-					this.BarItem.Dispose();
+					((IDisposable)this.BarItem).Dispose();
 				}
 
 				base.Dispose(disposing);

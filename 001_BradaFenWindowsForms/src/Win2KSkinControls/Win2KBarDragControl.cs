@@ -77,7 +77,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
     /// </summary>
     private void OnParentSizeChanged(object sender, EventArgs e)
     {
-      if(BarControl.BarItemsLayout == Orientation.Horizontal)
+      if(BarControl.BarItemsLayout == BarItemsLayout.Horizontal)
       {
         Size = new Size(6, Parent.Size.Height-4);
       }

@@ -12,7 +12,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 		{
 		}
 
-		protected override Win2KBarItemControlCore CreateCore()
+		protected override Win2KBarItemControl.Win2KBarItemControlCore CreateCore()
 		{
 			return new Win2KMDISysBarCore (this);
 		}

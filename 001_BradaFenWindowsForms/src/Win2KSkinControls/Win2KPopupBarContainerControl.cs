@@ -3,6 +3,11 @@ using System.Windows.Forms;
 
 namespace BradaFen.Windows.Forms.Win2KSkinControls
 {
+	internal class Win2KFloatingBarContainerControl : FloatingBarContainerControl
+	{
+		public Win2KFloatingBarContainerControl() { }
+	}
+
 	internal class Win2KPopupBarContainerControl : PopupBarContainerControl 
 	{
 		public Win2KPopupBarContainerControl()

@@ -45,7 +45,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 					Size s = Size.Empty;
 					// With neither image nor text the result is 4x4 from the padding alone, since
 					// measuring empty text gives a zero size.
-					if(this.BarItemsLayout == Layout.Horizontal)
+					if(this.BarItemsLayout == BarItemsLayout.Horizontal)
 					{
 						if (this.BarItem.Image != null)
 						{
@@ -118,7 +118,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 				}
 
 				Rectangle imageRectangle = Rectangle.Empty;
-				if(this.BarItemsLayout == Layout.Horizontal)
+				if(this.BarItemsLayout == BarItemsLayout.Horizontal)
 				{
 					if(this.BarItem.Image != null)
 					{

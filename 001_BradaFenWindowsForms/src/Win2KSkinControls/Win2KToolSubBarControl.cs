@@ -85,12 +85,12 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
       
     }
 
-    protected override Win2KBarItemControlCore CreateCore()
+    protected override Win2KBarItemControl.Win2KBarItemControlCore CreateCore()
     {
       return new Win2KToolSubBarControlCore(this);
     }
 
-    internal class Win2KToolSubBarControlCore : Win2KToolBarItemControlCore
+    internal class Win2KToolSubBarControlCore : Win2KToolBarItemControl.Win2KToolBarItemControlCore
     {
       public Win2KToolSubBarControlCore(BarItemControl impl) : base(impl)
       {
@@ -117,7 +117,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
           else
           {
             Size s;
-            if(BarItemsLayout == Orientation.Horizontal)
+            if(BarItemsLayout == BarItemsLayout.Horizontal)
             {
               s = Impl.BarItem.ActualImageSize;
               s += new Size(6, 4);
@@ -222,7 +222,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
         SizeF size;
         Point location;
 
-        if(BarItemsLayout == Orientation.Horizontal)
+        if(BarItemsLayout == BarItemsLayout.Horizontal)
         {
           if(CurrentItem.Image != null)
           {

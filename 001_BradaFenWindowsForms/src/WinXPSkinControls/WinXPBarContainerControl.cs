@@ -264,7 +264,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
         public override BarControl BarControl {
             // The first bar control of the container is the one being dragged; with no bar
             // controls there is nothing to drag and null is returned.
-            get { return BarContainer.BarControls.Count == 0 ? null : BarContainer.BarControls[0]; }
+            get { return BarContainer.BarControls.Count == 0 ? null : (BarControl)BarContainer.BarControls[0]; }
         }
 
         protected override void Dispose(bool disposing) {
@@ -404,7 +404,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
                 if (InputFocused) BarManager.InputFocus = null;
                 // Parent chain: caption label, then header, then container.
                 IBarContainer container = (IBarContainer) Parent.Parent.Parent;
-                while (container.BarControls.Count > 0) container.BarControls[0].Bar.Visible = false;
+                while (container.BarControls.Count > 0) ((BarControl)container.BarControls[0]).Bar.Visible = false;
             }
 
             protected override void Dispose(bool disposing) {

@@ -8,7 +8,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 	/// Drag handle, 5 pixels thick, running along the bar and resized whenever its parent changes
 	/// size.
 	/// </summary>
-	internal class WinXPBarDragControl : BradaFen.Windows.Forms.WinXPSkinControls.BarDragControl
+	internal class WinXPBarDragControl : BradaFen.Windows.Forms.BarDragControl
 	{
 		private EventHandler ParentSizeChanged;
 		public WinXPBarDragControl()

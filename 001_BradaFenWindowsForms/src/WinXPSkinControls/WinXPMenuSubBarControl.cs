@@ -11,7 +11,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 		}
 
-		protected override WinXPBarItemControlCore CreateCore()
+		protected override WinXPBarItemControl.WinXPBarItemControlCore CreateCore()
 		{
 			return new WinXPMenuSubBarControlCore(this);
 		}

@@ -8,8 +8,8 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 	/// </summary>
 	internal abstract class WinXPSubBarControl : SubBarControl
 	{
-		protected abstract WinXPBarItemControlCore CreateCore();
-		private WinXPBarItemControlCore core = null;
+		protected abstract WinXPBarItemControl.WinXPBarItemControlCore CreateCore();
+		private WinXPBarItemControl.WinXPBarItemControlCore core = null;
 
 		public WinXPSubBarControl(IBar item) : base(item)
 		{
@@ -18,7 +18,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 			core = CreateCore();
 		}
 
-		protected virtual WinXPBarItemControlCore Core
+		protected virtual WinXPBarItemControl.WinXPBarItemControlCore Core
 		{
 			get
 			{
@@ -56,7 +56,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 			}
 		}
 
-		internal abstract class WinXPSubBarControlCore : WinXPBarItemControlCore
+		internal abstract class WinXPSubBarControlCore : WinXPBarItemControl.WinXPBarItemControlCore
 		{
 			public WinXPSubBarControlCore(SubBarControl impl) : base (impl) {}
 			public new SubBarControl Impl	// this is hides old member, not overrides it.
