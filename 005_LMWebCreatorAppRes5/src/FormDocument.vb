@@ -39,6 +39,17 @@ Partial Public Class FormDocument
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+
+        ' The engine objects are created as FormApp creates its own, the document on the play panel.
+        m_ResMan = New System.Resources.ResourceManager("LMWebCreatorAppRes5.strings", Me.GetType().Assembly)
+        m_document = New CLMDocument
+        m_document.Initialise(panelPlay.Handle, m_ResMan.GetString("RES_APPREGBASEKEY"), m_ResMan.GetString("RES_ENVIRONMENT"), m_ResMan.GetString("RES_CDROM"), Application.ExecutablePath, m_ResMan.GetString("RES_APPNAME"), m_ResMan.GetString("RES_COMNAME"), m_ResMan.GetString("RES_WRPNAME"), m_ResMan.GetString("RES_HELPFILE"), 0)
+        m_document.GetKernel(m_kernel)
+        m_project = New CLMProject
+        AddHandler m_kernel.ElementSelectionChange, AddressOf OnElementSelectionChange
+        AddHandler m_kernel.PageChange, AddressOf OnPageChange
+        AddHandler m_kernel.PageSave, AddressOf OnPageSave
+        AddHandler m_kernel.ElementModified, AddressOf OnElementModified
     End Sub 'New
 
 #Region " SET TEXTE MENU EN/FR "
@@ -170,6 +181,8 @@ Partial Public Class FormDocument
         m_formapp = ParentForm
 
         SetTextMenu()
+        ' A document opens in the edit tab; the switch sets m_lastTab and the engine's mode.
+        tabControl1.SelectedTab = tabEdit
     End Sub
 
     ' Loads a project by name

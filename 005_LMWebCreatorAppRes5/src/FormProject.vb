@@ -52,7 +52,7 @@ Public Class FormProject
 		OpenFile.m_kernel = m_kernel
 		Dim arrayFileName() As String
 		' Keep only the part after the last backslash: "C:\web\site.prj" shows "site.prj".
-		arrayFileName = Split(project.filename, "\", -1, CompareMethod.Text)
+		arrayFileName = Split(project.filename, IO.Path.DirectorySeparatorChar, -1, CompareMethod.Text)
 		Dim FileName = arrayFileName(UBound(arrayFileName))
 		Me.Text &= " (" & FileName & ")"
 		' Keep the start page as loaded, so that OK can tell whether it changed.

@@ -118,9 +118,9 @@ Public Class FormToolObjects
         End If
         Dim i As Integer
         ' The pages are searched from the project file's directory. For "C:\site\p.prj", i is 8
-        ' and name is "C:\site". The filename needs at least one backslash, since with none Mid
+        ' and name is "C:\site". The filename needs at least one separator, since with none Mid
         ' gets a length of -1.
-        i = InStrRev(Doc.m_project.filename, "\")
+        i = InStrRev(Doc.m_project.filename, Path.DirectorySeparatorChar)
         Dim name As String
         name = Mid(Doc.m_project.filename, 1, i - 1)
         ProcessDirectory(name, ListBoxPages)
@@ -233,6 +233,10 @@ Public Class FormToolObjects
             Return
         End If
         Dim Doc As FormDocument = CType(m_app.ActiveMdiChild, FormDocument)
+        ' A document already closed (its kernel released) can still be activated while the program exits.
+        If Doc.m_kernel Is Nothing Then
+            Return
+        End If
 
         With Doc.m_kernel
 
@@ -533,7 +537,7 @@ Public Class FormToolObjects
         centery = e.Bounds.Y + (e.Bounds.Height - Me.Font.Height) / 2
         strtext = ""
         'Display of the file name of the miniature
-        pos = InStrRev(Doc.m_project.filename, "\")
+        pos = InStrRev(Doc.m_project.filename, Path.DirectorySeparatorChar)
         If pos > 0 Then
             ' The project directory part is cut from the page path. With a project
             ' "C:\site\p.prj", pos is 8, so "C:\site\sub\a.pag" shows as "...sub\a.pag". This
