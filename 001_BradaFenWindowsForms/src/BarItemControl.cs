@@ -231,12 +231,50 @@ namespace BradaFen.Windows.Forms
 				return;
 			}
 			if(InCustomizeMode)
+			{
 				FocusInput();
+				if(ParentBar != null && ParentBar.IsDDSource && BarItem.Customizable)
+					DoCustomizeDrag();
+			}
 			else if(!BarItem.Disabled)
 			{
 				FocusInput();
 				SetPressed(true);
 			}
+		}
+
+		/// <summary>
+		/// Drags the item to another place, onto another bar (see BarControl.OnDragDrop) or, when its
+		/// bar lets items move, off the bar, which takes it away. Escape ends the drag with no change.
+		/// </summary>
+		private void DoCustomizeDrag()
+		{
+			IBar bar = ParentBar;
+			int index = 0;
+			foreach(Control control in Parent.Controls)
+				if(control == this)
+					break;
+				else if(control is BarItemControl)
+					index++;
+			dragDropItem = this;
+			inCustomizeGradDropLoop = true;
+			DragDropEffects effect;
+			try
+			{
+				effect = DoDragDrop(BarItem, BarControl.AllowedItemDDEffects);
+			}
+			finally
+			{
+				inCustomizeGradDropLoop = false;
+			}
+			if(effect == DragDropEffects.None && dragDropItem == this && bar.AllowedDDEffects == DragDropEffects.Move)
+			{
+				if(index < bar.BarItems.Count && bar.BarItems[index] == BarItem)
+					((System.Collections.IList)bar.BarItems).RemoveAt(index);
+				else
+					bar.BarItems.Remove(BarItem);
+			}
+			dragDropItem = null;
 		}
 
 		/// <summary>

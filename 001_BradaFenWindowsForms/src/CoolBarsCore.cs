@@ -117,7 +117,10 @@ namespace BradaFen.Windows.Forms
 				packed["ColorDepth"]			= list.ColorDepth;
 				packed["ImageSize"]				= list.ImageSize;
 				packed["TransparentColor"]		= list.TransparentColor;
-				packed["ImageStream"]			= list.ImageStream;
+				// The images themselves: Mono cannot serialize an ImageListStreamer.
+				Image[] images = new Image[list.Images.Count];
+				((ICollection)list.Images).CopyTo(images, 0);
+				packed["Images"]				= images;
 				return packed;
 			}
 			public static ImageList UnpackImageList(System.Collections.Specialized.ListDictionary props)
@@ -131,8 +134,8 @@ namespace BradaFen.Windows.Forms
 					list.ImageSize			= (Size)props[ "ImageSize"		];
 				if(props[ "TransparentColor"	]	!= null)
 					list.TransparentColor	= (Color)props[ "TransparentColor"	];
-				if(props[ "ImageStream"		]	!= null)
-					list.ImageStream			= (ImageListStreamer)props[ "ImageStream"		];
+				if(props[ "Images"			]	!= null)
+					list.Images.AddRange((Image[])props[ "Images"			]);
 				return list;
 			}
 		}

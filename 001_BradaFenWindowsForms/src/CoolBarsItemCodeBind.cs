@@ -14,6 +14,7 @@ namespace BradaFen.Windows.Forms
 	public class CoolBarsItemCodeBind : Component, ICoolBarsItem
 	{
 		private ICoolBarsItem bindedItem = null;
+		private Guid bindingGuid = Guid.Empty;
 		private object bindingOwner = null;
 		private Form ownerForm = null;
 		private EventHandler idleHandler;
@@ -53,12 +54,15 @@ namespace BradaFen.Windows.Forms
 				return;
 			DetachBindingEvents(bindedItem);
 			bindedItem = item;
+			bindingGuid = item == null ? Guid.Empty : item.Guid;
 			AttachBindingEvents(bindedItem);
 		}
 
+		/// <summary>Binds the item of that Guid, now or, should it not exist yet, when first used.</summary>
 		public void Bind(Guid guid)
 		{
 			Bind(Find(guid));
+			bindingGuid = guid;
 		}
 
 		/// <summary>
@@ -83,22 +87,35 @@ namespace BradaFen.Windows.Forms
 			return null;
 		}
 
+		/// <summary>
+		/// The bound item. An item gone in a snapshot restore is found again by its Guid, once the
+		/// restore has made it anew.
+		/// </summary>
 		[Browsable(false)]
 		public ICoolBarsItem BindedItem
 		{
-			get { return bindedItem; }
+			get
+			{
+				if(bindedItem == null && bindingGuid != Guid.Empty)
+				{
+					Guid guid = bindingGuid;
+					Bind(Find(guid));
+					bindingGuid = guid;
+				}
+				return bindedItem;
+			}
 		}
 
 		[Browsable(false)]
 		public bool Binded
 		{
-			get { return bindedItem != null; }
+			get { return BindedItem != null; }
 		}
 
 		[Browsable(false)]
 		public Guid BindingGuid
 		{
-			get { return bindedItem == null ? Guid.Empty : bindedItem.Guid; }
+			get { return bindingGuid; }
 		}
 
 		/// <summary>
@@ -151,7 +168,9 @@ namespace BradaFen.Windows.Forms
 
 		private void OnBindingItemDisposed(object sender, EventArgs e)
 		{
+			Guid guid = bindingGuid;
 			Bind((ICoolBarsItem)null);
+			bindingGuid = guid;
 			if(BindingDisposed != null)
 				BindingDisposed(this, EventArgs.Empty);
 		}
@@ -167,28 +186,28 @@ namespace BradaFen.Windows.Forms
 		[DefaultValue(null)]
 		public string Name
 		{
-			get { return bindedItem.Name; }
-			set { bindedItem.Name = value; }
+			get { return BindedItem.Name; }
+			set { BindedItem.Name = value; }
 		}
 
 		[Browsable(false)]
 		public Guid Guid
 		{
-			get { return bindedItem.Guid; }
+			get { return bindingGuid; }
 		}
 
 		[Browsable(false)]
 		public IBarManager BarManager
 		{
-			get { return bindedItem == null ? null : bindedItem.BarManager; }
-			set { bindedItem.BarManager = value; }
+			get { return BindedItem == null ? null : BindedItem.BarManager; }
+			set { BindedItem.BarManager = value; }
 		}
 
 		[DefaultValue(true)]
 		public bool UIVisible
 		{
-			get { return bindedItem.UIVisible; }
-			set { bindedItem.UIVisible = value; }
+			get { return BindedItem.UIVisible; }
+			set { BindedItem.UIVisible = value; }
 		}
 
 		public event PropertyChangedEventHandler PropertyChanged;

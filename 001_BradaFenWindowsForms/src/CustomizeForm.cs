@@ -5,13 +5,19 @@ using System.Windows.Forms;
 namespace BradaFen.Windows.Forms
 {
 	/// <summary>
-	/// The customize dialog, one per manager. The bars are in customize mode while it shows; closing
-	/// it hides it.
+	/// The customize dialog, one per manager. The bars are in customize mode while it shows: their
+	/// items can be dragged to other places or off the bars, and commands from its list onto them.
+	/// It also shows or hides bars and sets the manager's options. Closing it hides it.
 	/// </summary>
 	internal class CustomizeForm : Form
 	{
 		private static CustomizeForm defaultForm = null;
 		private IBarManager manager;
+		private CheckedListBox bars = new CheckedListBox();
+		private Panel commandsPanel = new Panel();
+		private CommandsBar commands = null;
+		private CheckBox largeImages = new CheckBox(), toolTips = new CheckBox(), shortcuts = new CheckBox();
+		private ComboBox skins = new ComboBox();
 
 		public static Form GetDefaultForm(IBarManager manager)
 		{
@@ -23,17 +29,110 @@ namespace BradaFen.Windows.Forms
 		private CustomizeForm(IBarManager manager)
 		{
 			this.manager = manager;
-			Text = CoolBarsCore.GetString("Customize");
+			Text = CoolBarsCore.GetString("Customize").Replace("&", "").TrimEnd('.');
 			FormBorderStyle = FormBorderStyle.FixedToolWindow;
 			ShowInTaskbar = false;
 			StartPosition = FormStartPosition.Manual;
-			ClientSize = new Size(320, 240);
+			ClientSize = new Size(320, 280);
+			TabControl tabs = new TabControl();
+			tabs.Dock = DockStyle.Fill;
+			Controls.Add(tabs);
+
+			bars.Dock = DockStyle.Fill;
+			bars.CheckOnClick = true;
+			bars.ItemCheck += new ItemCheckEventHandler(OnBarCheck);
+			Page(tabs, "BarList").Controls.Add(bars);
+
+			TabPage page = Page(tabs, "Commands");
+			commandsPanel.Dock = DockStyle.Fill;
+			commandsPanel.AutoScroll = true;
+			page.Controls.Add(commandsPanel);
+
+			page = Page(tabs, "Options");
+			int y = 8;
+			foreach(CheckBox box in new CheckBox[] {largeImages, toolTips, shortcuts})
+			{
+				box.Bounds = new Rectangle(8, y, 290, 20);
+				box.CheckedChanged += new EventHandler(OnOptionChanged);
+				page.Controls.Add(box);
+				y += 24;
+			}
+			largeImages.Text = CoolBarsCore.GetString("LargeIcons");
+			toolTips.Text = CoolBarsCore.GetString("ShowToolTips");
+			shortcuts.Text = CoolBarsCore.GetString("ShowShortcutInToolTips");
+			Label look = new Label();
+			look.Text = CoolBarsCore.GetString("Skin");
+			look.Bounds = new Rectangle(8, y + 4, 60, 20);
+			page.Controls.Add(look);
+			skins.DropDownStyle = ComboBoxStyle.DropDownList;
+			skins.Bounds = new Rectangle(70, y, 200, 20);
+			skins.SelectedIndexChanged += new EventHandler(OnOptionChanged);
+			page.Controls.Add(skins);
 		}
 
+		private static TabPage Page(TabControl tabs, string name)
+		{
+			TabPage page = new TabPage(CoolBarsCore.GetString(name));
+			tabs.TabPages.Add(page);
+			return page;
+		}
+
+		/// <summary>Shown, it lists the bars, the commands and the options as they are now.</summary>
 		protected override void OnVisibleChanged(EventArgs e)
 		{
 			base.OnVisibleChanged(e);
 			CoolBarsCore.SetCustomizeMode(Visible);
+			if(!Visible)
+				return;
+			bars.Items.Clear();
+			foreach(IBar bar in manager.Bars)
+				if(bar.UIVisible)
+					bars.Items.Add(new BarEntry(bar), bar.Visible);
+
+			ListCommands();
+			largeImages.Checked = manager.ShowLargeImages;
+			toolTips.Checked = manager.ShowToolTips;
+			shortcuts.Checked = manager.ShowShortcutInToolTips;
+			skins.Items.Clear();
+			foreach(ISkin skin in manager.Skins)
+				skins.Items.Add(new SkinEntry(skin));
+			skins.SelectedIndex = manager.Skins.IndexOf(manager.Skin);
+		}
+
+		/// <summary>The named commands, built-in ones (named "__...") left out but the separator.</summary>
+		private void ListCommands()
+		{
+			if(commands != null)
+				commands.Dispose();
+			commands = new CommandsBar();
+			commands.Behavior = manager.DefaultPopupBarBehavior;
+			foreach(IBarItem item in manager.BarItems)
+				if(item is Separator || item.UIVisible && item.Customizable && item.Name != null && !item.Name.StartsWith("__"))
+					commands.BarItems.Add(item);
+			commandsPanel.Controls.Add(commands.CreateControlEx());
+		}
+
+		private void OnBarCheck(object sender, ItemCheckEventArgs e)
+		{
+			IBar bar = ((BarEntry)bars.Items[e.Index]).Bar;
+			if(bar.Mondatory)
+				e.NewValue = CheckState.Checked;
+			bar.Visible = e.NewValue == CheckState.Checked;
+		}
+
+		private void OnOptionChanged(object sender, EventArgs e)
+		{
+			if(sender == largeImages)
+				manager.ShowLargeImages = largeImages.Checked;
+			else if(sender == toolTips)
+				manager.ShowToolTips = toolTips.Checked;
+			else if(sender == shortcuts)
+				manager.ShowShortcutInToolTips = shortcuts.Checked;
+			else if(manager.Skin != ((SkinEntry)skins.SelectedItem).Skin)
+			{
+				manager.Skin = ((SkinEntry)skins.SelectedItem).Skin;
+				ListCommands();
+			}
 		}
 
 		protected override void OnFormClosing(FormClosingEventArgs e)
@@ -46,9 +145,34 @@ namespace BradaFen.Windows.Forms
 			}
 		}
 
-		/// <summary>The bar listing the commands to drag onto bars.</summary>
+		private class BarEntry
+		{
+			public IBar Bar;
+			public BarEntry(IBar bar) { Bar = bar; }
+			public override string ToString() { return Bar.Label.Replace("&", ""); }
+		}
+
+		private class SkinEntry
+		{
+			public ISkin Skin;
+			public SkinEntry(ISkin skin) { Skin = skin; }
+			public override string ToString() { return Skin.Name; }
+		}
+
+		/// <summary>The bar listing the commands to drag onto bars: they are copied, never moved.</summary>
 		internal class CommandsBar : Bar
 		{
+			public CommandsBar()
+			{
+				UIVisible = false;
+				Customizable = false;
+			}
+
+			public override bool IsDDSource
+			{
+				get { return true; }
+			}
+
 			protected override object MakeCoolBarsItemSnapshot()
 			{
 				return null;

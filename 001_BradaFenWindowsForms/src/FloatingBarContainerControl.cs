@@ -7,12 +7,17 @@ namespace BradaFen.Windows.Forms
 {
 	/// <summary>
 	/// Top-level tool window of a floating bar, with the skin's caption and borders. It takes its
-	/// place and width from the bar's FloatingBounds and keeps them in step when it moves.
+	/// place and width from the bar's FloatingBounds and keeps them in step when it moves or is
+	/// sized by a border; while sizing it holds the manager's input focus.
 	/// </summary>
-	internal class FloatingBarContainerControl : Control, IBarContainer
+	internal class FloatingBarContainerControl : Control, IBarContainer, IInputHandler
 	{
 		private BarContainerControlCore core;
 		private bool inLayout = false;
+		private DockStyle sizing = DockStyle.None;
+		private Point sizingStart;
+		private Rectangle sizingBounds;
+		private bool inputCapture = false;
 
 		public FloatingBarContainerControl()
 		{
@@ -121,10 +126,105 @@ namespace BradaFen.Windows.Forms
 			BringToFront();
 		}
 
-		/// <summary>Sizing by the border on that edge.</summary>
+		/// <summary>
+		/// Sizing by the border on that edge: the bar wraps to the width the pointer gives, or for
+		/// a height, to as many rows as fit in it; the opposite edge stays in place.
+		/// </summary>
 		public void StartSizing(DockStyle edge)
 		{
+			sizing = edge;
+			sizingStart = Control.MousePosition;
+			sizingBounds = Bounds;
+			InputCapture = true;
 		}
+
+		public void OnMouseMove(Point p)
+		{
+			if(sizing == DockStyle.None || core.Bars.Count == 0)
+				return;
+			BarControl bar = (BarControl)core.Bars[0];
+			Point d = PointToScreen(p) - (Size)sizingStart;
+			int width;
+			if(sizing == DockStyle.Left || sizing == DockStyle.Right)
+				width = sizingBounds.Width + (sizing == DockStyle.Right ? d.X : -d.X) - Skin.NonBarItemsSize(this).Width;
+			else
+			{
+				int height = sizingBounds.Height + (sizing == DockStyle.Bottom ? d.Y : -d.Y) - Skin.NonBarItemsSize(this).Height;
+				width = bar.MaxWidthNeeded / Math.Max(1, height / Math.Max(1, bar.RowHeight)) + bar.Skin.NonItemsSize(bar).Width;
+			}
+			width = Math.Max(bar.MinWidthNeeded, Math.Min(bar.MaxWidthNeeded, width));
+			if(width == bar.Width)
+				return;
+			bar.Width = width;
+			LayoutBars();
+			if(sizing == DockStyle.Left)
+				Left = sizingBounds.Right - Width;
+			if(sizing == DockStyle.Top)
+				Top = sizingBounds.Bottom - Height;
+		}
+
+		public void OnMouseUp(Point p)
+		{
+			if(InputFocused)
+				BarManager.InputFocus = null;
+		}
+
+		public void OnKeystroke(IntPtr vkCode)
+		{
+			if(vkCode.ToInt32() == (int)Keys.Escape && InputFocused)
+				BarManager.InputFocus = null;
+		}
+
+		public void OnLostFocus()
+		{
+			sizing = DockStyle.None;
+			inputCapture = false;
+		}
+
+		public bool InputCapture
+		{
+			get { return inputCapture; }
+			set
+			{
+				if(value)
+					FocusInput();
+				inputCapture = value && InputFocused;
+			}
+		}
+
+		public void FocusInput()
+		{
+			BarManager.InputFocus = this;
+		}
+
+		public bool InputFocused
+		{
+			get { return BarManager.InputFocus == this; }
+		}
+
+		public ICoolBarsUIItem CoolBarsItem
+		{
+			get { return Bar; }
+		}
+
+		public object DesignTimeComponent
+		{
+			get { return null; }
+		}
+
+		public bool CanControlUIChain
+		{
+			get { return false; }
+		}
+
+		public void OnMouseEnter() {}
+		public void OnMouseLeave() {}
+		public void OnMouseDown(Point p) {}
+		public void OnRMouseDown(Point p) {}
+		public void OnRMouseUp(Point p) {}
+		public void OnMMouseDown(Point p) {}
+		public void OnMMouseUp(Point p) {}
+		public void OnGotInputFocus() {}
 
 		#region IBarContainer
 		/// <summary>The skin's caption and borders are added once the manager is known.</summary>

@@ -165,11 +165,6 @@ namespace BradaFen.Windows.Forms
 					BarItems.Add(new ChildItem(child, i++, child == main.ActiveMdiChild));
 		}
 
-		protected override object MakeCoolBarsItemSnapshot()
-		{
-			return null;
-		}
-
 		protected override void Dispose(bool disposing)
 		{
 			if(disposing)

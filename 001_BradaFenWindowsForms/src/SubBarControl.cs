@@ -44,13 +44,18 @@ namespace BradaFen.Windows.Forms
 		{
 			if(IsInPopupLoop || BarControl != null && BarControl.PreventChildPopups)
 				return;
-			popupBarControl = ((IBarInternal)BarItem).Popup(this);
+			popupBarControl = Popup();
 			if(popupBarControl == null)
 				return;
 			popupBarControl.Disposed += PopupDisposedHandler;
 			if(ShowChildPopup != null)
 				ShowChildPopup(this, EventArgs.Empty);
 			Invalidate();
+		}
+
+		protected virtual BarControl Popup()
+		{
+			return ((IBarInternal)BarItem).Popup(this);
 		}
 
 		/// <summary>
@@ -190,7 +195,8 @@ namespace BradaFen.Windows.Forms
 	}
 
 	/// <summary>
-	/// The overflow button at the end of a docked toolbar: its popup shows the bar's items.
+	/// The overflow button at the end of a docked toolbar (and the customize button of a floating
+	/// one): its popup shows the bar's items hidden for want of room, then the customize command.
 	/// </summary>
 	internal abstract class BarCustomizeControl : SubBarControl, IUIInfrastructureSupport
 	{
@@ -201,6 +207,34 @@ namespace BradaFen.Windows.Forms
 		public override bool CanControlUIChain
 		{
 			get { return false; }
+		}
+
+		protected override BarControl Popup()
+		{
+			ItemsBar items = new ItemsBar();
+			if(BarControl != null)
+				foreach(Control control in BarControl.Controls)
+					if(control is BarItemControl && !(control is IUIInfrastructureSupport) && !control.Visible)
+						items.BarItems.Add(((BarItemControl)control).BarItem);
+			if(!BarManager.DisableCustomization)
+			{
+				items.BarItems.Add((IBarItem)((ISearchable)BarManager.BarItems).Find(Separator.predefinedGuid));
+				items.BarItems.Add((IBarItem)((ISearchable)BarManager.BarItems).Find(CustomizeBarItem.predefinedGuid));
+			}
+			BarControl popup = items.BarItems.Count == 0 ? null : ((IBarInternal)items).Popup(this);
+			if(popup == null)
+				items.Dispose();
+			else
+				popup.Disposed += delegate { items.Dispose(); };
+			return popup;
+		}
+
+		private class ItemsBar : UIHiddenBar
+		{
+			protected override object MakeCoolBarsItemSnapshot()
+			{
+				return null;
+			}
 		}
 	}
 }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Concurrent;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Linq;
@@ -8,6 +9,7 @@ using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using BradaFen.Windows.Forms;
+using ToolBar = BradaFen.Windows.Forms.ToolBar;
 using Xunit;
 
 namespace BradaFen.Tests
@@ -76,6 +78,7 @@ namespace BradaFen.Tests
 			public void Dispose()
 			{
 				parts.Dispose();
+				Bars.MainMenu = null;
 				Bars.MainForm = null;
 				Form.Dispose();
 			}
@@ -121,6 +124,34 @@ namespace BradaFen.Tests
 			return ((BarItemControl)w.Bars.InputFocus).BarItem;
 		}
 
+		// A mouse message as the message loop hands it on: the point is in the target's client area.
+		static void Mouse(Control target, int msg, Point p)
+		{
+			var m = Message.Create(target.Handle, msg, IntPtr.Zero, (IntPtr)((p.Y << 16) | (p.X & 0xFFFF)));
+			Application.FilterMessage(ref m);
+		}
+
+		static void Idle()
+		{
+			Application.RaiseIdle(EventArgs.Empty);
+			Application.DoEvents();
+		}
+
+		static IEnumerable<Control> Descendants(Control c)
+		{
+			return c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(Descendants(k)));
+		}
+
+		static BarControl LastPopup()
+		{
+			return (BarControl)WINAPI.TopLevels.OfType<PopupBarContainerControl>().Last().Controls.OfType<BarControl>().Single();
+		}
+
+		static string[] Labels(BarControl bar)
+		{
+			return bar.Controls.OfType<BarItemControl>().Where(c => !(c.BarItem is Separator)).Select(c => c.BarItem.Label).ToArray();
+		}
+
 		[Fact]
 		public void MenuBarIsDrivenFromTheKeyboard()
 		{
@@ -159,10 +190,10 @@ namespace BradaFen.Tests
 				var grid = w.Item(new BarCheckItem { ImageIndex = 0 }, "Grid", clicked);
 				grid.Click += (s, e) => clicked.Add(grid.Checked);
 				var right = w.Item(new BarItem(), "Right", clicked);
-				var edit = w.Bar(new BradaFen.Windows.Forms.ToolBar(), "Edit", Point.Empty, w.Item(new BarItem(), "Cut", clicked), w.Bars.BarItems["__DefaultSeparator"], grid);
-				var insert = w.Bar(new BradaFen.Windows.Forms.ToolBar(), "Insert", new Point(200, 0), w.Item(new BarItem(), "Image", clicked));
-				var format = w.Bar(new BradaFen.Windows.Forms.ToolBar(), "Format", new Point(0, 40), w.Item(new BarItem(), "Bold", clicked));
-				var status = w.Bar(new BradaFen.Windows.Forms.ToolBar { DockStyle = DockStyle.Bottom, Moveable = false }, "Status", Point.Empty,
+				var edit = w.Bar(new ToolBar(), "Edit", Point.Empty, w.Item(new BarItem(), "Cut", clicked), w.Bars.BarItems["__DefaultSeparator"], grid);
+				var insert = w.Bar(new ToolBar(), "Insert", new Point(200, 0), w.Item(new BarItem(), "Image", clicked));
+				var format = w.Bar(new ToolBar(), "Format", new Point(0, 40), w.Item(new BarItem(), "Bold", clicked));
+				var status = w.Bar(new ToolBar { DockStyle = DockStyle.Bottom, Moveable = false }, "Status", Point.Empty,
 					w.Item(new BarItem(), "Left", clicked), w.Bars.BarItems["__DefaultRightAlignSeparator"], right);
 				foreach (var bar in new[] { edit, insert, format, status })
 					bar.Visible = true;
@@ -226,7 +257,7 @@ namespace BradaFen.Tests
 			OnUi(w =>
 			{
 				var grid = w.Item(new BarCheckItem(), "Grid", new ArrayList());
-				var bar = w.Bar(new BradaFen.Windows.Forms.ToolBar(), "View", Point.Empty, grid);
+				var bar = w.Bar(new ToolBar(), "View", Point.Empty, grid);
 				bar.Visible = true;
 				w.Show();
 				int repaints = 0;
@@ -239,6 +270,352 @@ namespace BradaFen.Tests
 				}
 				grid.Label = "Grid lines";
 				Assert.Equal("Grid lines", ControlOf(bar, grid).Text);
+			});
+		}
+
+		[Fact]
+		public void BarsMoveByTheirGripToOtherRowsAndEdges()
+		{
+			OnUi(w =>
+			{
+				var edit = w.Bar(new ToolBar(), "Edit", Point.Empty, w.Item(new BarItem(), "Cut", new ArrayList()));
+				var insert = w.Bar(new ToolBar(), "Insert", new Point(200, 0), w.Item(new BarItem(), "Image", new ArrayList()));
+				edit.Visible = insert.Visible = true;
+				w.Show();
+				Mouse(insert.DragControl, 0x201, new Point(2, 5));
+				Mouse(w.Form, 0x200, new Point(150, 35));
+				Assert.NotSame(edit.BarControl.Parent, insert.BarControl.Parent);
+				Assert.Equal(edit.BarControl.Parent.Bottom, insert.BarControl.Parent.Top);
+				Mouse(w.Form, 0x200, new Point(150, 150));
+				Assert.True(insert.Floating);
+				Assert.Equal(insert.BarControl.Parent.Bounds, insert.FloatingBounds);
+				Mouse(w.Form, 0x200, new Point(3, 150));
+				Mouse(w.Form, 0x202, new Point(3, 150));
+				Assert.Equal(DockStyle.Left, insert.BarControl.Parent.Dock);
+				Assert.Null(w.Bars.InputFocus);
+			});
+		}
+
+		[Fact]
+		public void FloatingBarsSizeCloseAndDockAgain()
+		{
+			OnUi(w =>
+			{
+				var tools = w.Bar(new ToolBar { Floating = true, FloatingBounds = new Rectangle(300, 200, 0, 0) }, "Tools", Point.Empty,
+					Enumerable.Range(1, 6).Select(i => w.Item(new BarItem(), "Command " + i, new ArrayList())).ToArray());
+				tools.Visible = true;
+				w.Show();
+				var box = (FloatingBarContainerControl)tools.BarControl.Parent;
+				Assert.Equal(new Point(300, 200), box.Location);
+				Assert.Equal("Tools", box.Caption);
+				int height = box.Height;
+				Cursor.Position = box.PointToScreen(new Point(box.Width - 1, 20));
+				box.StartSizing(DockStyle.Right);
+				Mouse(box, 0x200, new Point(box.Width / 2, 20));
+				Mouse(box, 0x202, new Point(box.Width / 2, 20));
+				Assert.True(box.Height > height);
+				Assert.Equal(box.Bounds, tools.FloatingBounds);
+				var close = Descendants(box).OfType<BarItemControl>().Single(c => c.BarItem.Name == "__CloseFloatingBar");
+				Click(close);
+				Assert.False(tools.Visible);
+				tools.Visible = true;
+				var caption = Descendants(tools.BarControl.Parent).OfType<BarItemControl>().Single(c => c.BarItem.Name == "__CloseFloatingBar").Parent;
+				typeof(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(caption, new object[] { EventArgs.Empty });
+				Assert.False(tools.Floating);
+				Assert.IsType<DockedBarContainerControl>(tools.BarControl.Parent);
+			});
+		}
+
+		[Fact]
+		public void TheChevronListsTheHiddenItems()
+		{
+			OnUi(w =>
+			{
+				w.Form.Width = 200;
+				var tools = w.Bar(new ToolBar(), "Tools", Point.Empty,
+					Enumerable.Range(1, 6).Select(i => w.Item(new BarItem(), "Command " + i, new ArrayList())).ToArray());
+				tools.Visible = true;
+				w.Show();
+				var chevron = tools.BarControl.Controls.OfType<BarCustomizeControl>().Single();
+				Click(chevron);
+				var labels = Labels(chevron.PopupBarControl);
+				Assert.DoesNotContain("&Command 1", labels);
+				Assert.Equal(new[] { "&Command 5", "&Command 6", "&Customize..." }, labels.Skip(labels.Length - 3));
+				Assert.All(labels.Take(labels.Length - 1), l => Assert.False(ControlOf(tools, tools.BarItems.Cast<IBarItem>().First(i => i.Label == l)).Visible));
+				w.Bars.InputFocus = null;
+			});
+		}
+
+		[Fact]
+		public void BarsServeAsContextMenus()
+		{
+			OnUi(w =>
+			{
+				var clicked = new ArrayList();
+				var edit = w.Bar(new Bar { UIVisible = false }, "Edit", Point.Empty, w.Item(new BarItem(), "Cut", clicked), w.Item(new BarItem(), "Copy", clicked));
+				var tools = w.Bar(new ToolBar(), "Tools", Point.Empty, w.Item(new BarItem(), "Bold", clicked));
+				tools.Visible = true;
+				var box = new TextBox();
+				w.Form.Controls.Add(box);
+				w.Bars.SetCoolContext(box, edit);
+				Assert.Same(edit, w.Bars.GetCoolContext(box).Bar);
+				w.Show();
+				box.ContextMenu.Show(box, Point.Empty);
+				Assert.Equal(new[] { "&Cut", "&Copy" }, Labels(LastPopup()));
+				Click(LastPopup().Controls[1]);
+				Assert.Equal(new[] { "Copy" }, clicked.ToArray());
+				// The docked bars' own context menu lists them; a click hides or shows one.
+				var container = tools.BarControl.Parent;
+				container.ContextMenu.Show(container, Point.Empty);
+				Click(LastPopup().Controls.OfType<BarItemControl>().First(c => c.BarItem.Label == "Tools"));
+				Assert.False(tools.Visible);
+			});
+		}
+
+		[Fact]
+		public void MdiChildrenAreListedAndMergedWhenMaximized()
+		{
+			OnUi(w =>
+			{
+				w.Form.IsMdiContainer = true;
+				var window = w.Bar(new Bar { UIVisible = false }, "Window", Point.Empty, (IBarItem)w.Bars.Bars["__DefaultWindowList"]);
+				var menu = w.Bar(new MenuBar { Fixed = true }, "Menu", Point.Empty, window);
+				menu.Visible = true;
+				Form a = new Form { Text = "A", MdiParent = w.Form }, b = new Form { Text = "B", MdiParent = w.Form };
+				a.Show();
+				b.Show();
+				w.Show();
+				Click(ControlOf(menu, window));
+				Assert.Equal(new[] { "&1 A", "&2 B" }, Labels(LastPopup()));
+				Assert.True(((IBarCheckItem)((BarItemControl)LastPopup().Controls[1]).BarItem).Checked);
+				Click(LastPopup().Controls[0]);
+				Assert.Same(a, w.Form.ActiveMdiChild);
+				Idle();
+				int height = w.Form.ClientSize.Height;
+				a.WindowState = FormWindowState.Maximized;
+				Idle();
+				Assert.Equal(height, w.Form.ClientSize.Height);
+				Assert.IsType<MDISysBar>(menu.BarItems[0]);
+				Assert.Equal(new[] { typeof(MergedRightAlignSeparator), typeof(MDIMinimizeBarItem), typeof(MDIRestoreBarItem), typeof(MDICloseBarItem) },
+					menu.BarItems.Cast<object>().Skip(2).Select(i => i.GetType()));
+				Assert.True(ControlOf(menu, menu.BarItems[5]).Right > w.Form.ClientSize.Width - 20);
+				Click(ControlOf(menu, menu.BarItems[4]));
+				Idle();
+				Assert.Equal(FormWindowState.Normal, a.WindowState);
+				Assert.Equal(new IBarItem[] { window }, menu.BarItems.Cast<IBarItem>());
+			});
+		}
+
+		[Fact]
+		public void SkinsSwitchAtRunTime()
+		{
+			OnUi(w =>
+			{
+				w.Bars.NormalImages.Images.Add(new Bitmap(16, 16));
+				var list = (IBarItem)w.Bars.Bars["__DefaultWindowList"];
+				var window = w.Bar(new Bar { UIVisible = false }, "Window", Point.Empty, list);
+				var tools = w.Bar(new ToolBar(), "Tools", Point.Empty, w.Item(new BarItem { ImageIndex = 0 }, "Bold", new ArrayList()));
+				tools.Visible = true;
+				w.Show();
+				w.Bars.Skin = w.Bars.Skins[1];
+				Assert.StartsWith("Win2K", tools.BarControl.GetType().Name);
+				w.Bars.Skin = w.Bars.Skins[0];
+				Assert.StartsWith("WinXP", tools.BarControl.GetType().Name);
+				Assert.Same(list, window.BarItems[0]);
+				Assert.Single(w.Bars.NormalImages.Images);
+			});
+		}
+
+		[Fact]
+		public void CustomizingShowsBarsAndDropsCommandsOnThem()
+		{
+			OnUi(w =>
+			{
+				var cut = w.Item(new BarItem(), "Cut", new ArrayList());
+				var paste = w.Item(new BarItem(), "Paste", new ArrayList());
+				var tools = w.Bar(new ToolBar(), "Tools", Point.Empty, cut);
+				tools.Visible = true;
+				w.Show();
+				var customize = w.Bars.BarItems["__DefaultCustomize"];
+				w.Bars.DisableCustomization = true;
+				customize.FireClick();
+				Assert.False(w.Bars.CustomizeForm.Visible);
+				w.Bars.DisableCustomization = false;
+				customize.FireClick();
+				var form = w.Bars.CustomizeForm;
+				Assert.True(w.Bars.InCustomizeMode);
+				var bars = Descendants(form).OfType<CheckedListBox>().Single();
+				bars.SetItemChecked(bars.Items.Cast<object>().Select(o => o.ToString()).ToList().IndexOf("Tools"), false);
+				Assert.False(tools.Visible);
+				tools.Visible = true;
+				// A command dragged from the dialog's list is copied onto the bar, after the item it is dropped on.
+				BarItemControl.dragDropItem = Descendants(form).OfType<BarItemControl>().Single(c => c.BarItem == paste);
+				var target = tools.BarControl;
+				var at = target.PointToScreen(new Point(ControlOf(tools, cut).Right - 2, 5));
+				typeof(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic | BindingFlags.Instance)
+					.Invoke(target, new object[] { new DragEventArgs(null, 0, at.X, at.Y, DragDropEffects.Copy, DragDropEffects.Copy) });
+				Assert.Equal(new IBarItem[] { cut, paste }, tools.BarItems.Cast<IBarItem>());
+				Assert.Contains(Descendants(form).OfType<BarItemControl>(), c => c.BarItem == paste);
+				var tips = Descendants(form).OfType<CheckBox>().ElementAt(1);
+				tips.Checked = false;
+				Assert.False(w.Bars.ShowToolTips);
+				tips.Checked = true;
+				form.Close();
+				Assert.False(w.Bars.InCustomizeMode);
+			});
+		}
+
+		[Fact]
+		public void TheLayoutComesBackFromTheRegistry()
+		{
+			OnUi(w =>
+			{
+				Bar tools = w.Bar(new ToolBar { DockStyle = DockStyle.Left }, "Tools", new Point(0, 40), w.Item(new BarItem(), "Cut", new ArrayList()));
+				Bar more = w.Bar(new ToolBar { Floating = true, FloatingBounds = new Rectangle(300, 200, 0, 0) }, "More", Point.Empty, tools.BarItems[0]);
+				tools.Visible = more.Visible = true;
+				w.Show();
+				typeof(CoolBarsCore).GetMethod("SerializeToTheRegistry", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(CoolBarsCore.DefaultManager, null);
+				// As in a new run, the bars and items made by code are gone before the restore.
+				tools.Dispose();
+				more.Dispose();
+				((IDisposable)w.Bars.BarItems["Cut"]).Dispose();
+				w.Bars.Restore();
+				Application.UserAppDataRegistry.DeleteValue("CoolBars");
+				tools = (Bar)w.Bars.Bars["Tools"];
+				more = (Bar)w.Bars.Bars["More"];
+				w.Add(tools);
+				w.Add(more);
+				Assert.Equal(DockStyle.Left, tools.BarControl.Parent.Dock);
+				Assert.Equal(new Point(300, 200), more.BarControl.Parent.Location);
+				Assert.Equal("&Cut", tools.BarItems[0].Label);
+				var bind = w.Add(new BarItemCodeBind());
+				bind.Bind("Cut");
+				Assert.Same(more.BarItems[0], w.Add((BarItem)bind.BindedItem));
+			});
+		}
+
+		[Fact]
+		public void BarsDockedAtTheBottomEdgeStayInsideTheStatusBar()
+		{
+			OnUi(w =>
+			{
+				var status = new CoolStatusBar();
+				w.Form.Controls.Add(status);
+				var tools = w.Bar(new ToolBar { Floating = true, FloatingBounds = new Rectangle(300, 100, 0, 0) }, "Tools", Point.Empty, w.Item(new BarItem(), "Bold", new ArrayList()));
+				tools.Visible = true;
+				w.Show();
+				Mouse(tools.DragControl, 0x201, new Point(5, 5));
+				Mouse(w.Form, 0x200, new Point(100, status.Top - 8));
+				Mouse(w.Form, 0x202, new Point(100, status.Top - 8));
+				Assert.Equal(DockStyle.Bottom, tools.BarControl.Parent.Dock);
+				Assert.Equal(status.Top, tools.BarControl.Parent.Bottom);
+				Assert.Equal(w.Form.ClientSize.Height, status.Bottom);
+			});
+		}
+
+		[Fact]
+		public void ARowTooShortShrinksTheLessDominantBars()
+		{
+			OnUi(w =>
+			{
+				var bars = Enumerable.Range(0, 3).Select(b => w.Bar(new ToolBar(), "Bar " + b, new Point(200 * b, 0),
+					Enumerable.Range(1, 4).Select(i => w.Item(new BarItem(), "Command " + b + i, new ArrayList())).ToArray())).ToArray();
+				foreach (var bar in bars)
+					bar.Visible = true;
+				w.Show();
+				bars[1].DockPoint = new Point(150, 0);
+				var controls = bars.Select(b => (BarControl)b.BarControl).ToArray();
+				Assert.Equal(controls[1].MaxSize.Width, controls[1].Width);
+				Assert.True(controls[0].IsCollapsed || controls[2].IsCollapsed);
+				Assert.True(controls[0].Right <= controls[1].Left && controls[1].Right <= controls[2].Left);
+				Assert.True(controls[2].Right <= controls[2].Parent.Width);
+				Assert.All(controls, c => Assert.Equal(0, c.Top));
+			});
+		}
+
+		[Fact]
+		public void ASnapshotRestoresItemsAndPlaces()
+		{
+			OnUi(w =>
+			{
+				var separator = w.Bars.BarItems["__DefaultSeparator"];
+				var clicked = new ArrayList();
+				BarItem cut = w.Item(new BarItem(), "Cut", clicked), copy = w.Item(new BarItem(), "Copy", clicked);
+				var more = w.Bar(new Bar { UIVisible = false }, "More", Point.Empty, w.Item(new BarItem(), "Paste", clicked));
+				var tools = w.Bar(new ToolBar(), "Tools", new Point(40, 0), cut, separator, copy, separator, more);
+				var hidden = w.Bar(new ToolBar { Floating = true, FloatingBounds = new Rectangle(300, 200, 120, 0) }, "Hidden", Point.Empty, cut);
+				tools.Visible = true;
+				w.Show();
+				var snapshot = w.Bars.MakeSnapshot();
+				tools.BarItems.RemoveAt(1);
+				tools.DockStyle = DockStyle.Right;
+				hidden.Floating = false;
+				hidden.Visible = true;
+				w.Bars.RestoreFromSnapshot(snapshot);
+				Assert.Equal(new IBarItem[] { cut, separator, copy, separator, more }, tools.BarItems.Cast<IBarItem>());
+				Assert.Equal(DockStyle.Top, tools.BarControl.Parent.Dock);
+				Assert.Equal(new Point(40, 0), tools.BarControl.Location);
+				Assert.False(hidden.Visible);
+				Assert.True(hidden.Floating);
+				Assert.Equal(new Rectangle(300, 200, 120, 0), hidden.FloatingBounds);
+				Assert.Equal("&Paste", more.BarItems[0].Label);
+			});
+		}
+
+		[Fact]
+		public void BarPropertiesSetAgainMakeTheSameRows()
+		{
+			OnUi(w =>
+			{
+				Func<string, int, Bar> make = (name, x) => w.Bar(new ToolBar(), name, new Point(x, 0), w.Item(new BarItem(), name + "Item", new ArrayList()));
+				Bar edit = make("Edit", 0), insert = make("Insert", 200);
+				edit.Visible = insert.Visible = true;
+				w.Show();
+				Mouse(insert.DragControl, 0x201, new Point(2, 5));
+				Mouse(w.Form, 0x200, new Point(150, 35));
+				Mouse(w.Form, 0x202, new Point(150, 35));
+				var saved = new[] { edit, insert }.Select(b => new { b.DockStyle, b.DockPoint, b.DockOrder, Bounds = b.BarControl.Bounds, Top = b.BarControl.Parent.Top }).ToArray();
+				edit.Dispose();
+				insert.Dispose();
+				// As FormApp restores its toolbars: the places first, Visible last.
+				var again = new[] { make("Edit2", 0), make("Insert2", 0) };
+				for (int i = 0; i < 2; i++)
+				{
+					again[i].DockStyle = saved[i].DockStyle;
+					again[i].DockPoint = saved[i].DockPoint;
+					again[i].DockOrder = saved[i].DockOrder;
+					again[i].Visible = true;
+				}
+				Application.DoEvents();
+				Assert.Equal(saved.Select(s => s.Top), again.Select(b => b.BarControl.Parent.Top));
+				Assert.Equal(saved.Select(s => s.Bounds.Location), again.Select(b => b.BarControl.Location));
+			});
+		}
+
+		[Fact]
+		public void TheMergeFollowsTheActiveMaximizedChild()
+		{
+			OnUi(w =>
+			{
+				w.Form.IsMdiContainer = true;
+				var menu = w.Bar(new MenuBar { Fixed = true }, "Menu", Point.Empty, w.Bar(new Bar { UIVisible = false }, "File", Point.Empty));
+				menu.Visible = true;
+				Form a = new Form { Text = "A", MdiParent = w.Form }, b = new Form { Text = "B", MdiParent = w.Form };
+				a.Show();
+				b.Show();
+				w.Show();
+				Idle();
+				b.WindowState = FormWindowState.Maximized;
+				Idle();
+				Assert.Equal("B", menu.BarItems[0].Label);
+				a.Activate();
+				Idle();
+				Assert.Equal("A", menu.BarItems[0].Label);
+				Assert.Equal(1, menu.BarItems.Cast<IBarItem>().Count(i => i is MDISysBar));
+				a.Close();
+				Idle();
+				Assert.Equal(b.WindowState == FormWindowState.Maximized ? "B" : "&File", menu.BarItems[0].Label);
+				Assert.Equal(b.WindowState == FormWindowState.Maximized ? 6 : 1, menu.BarItems.Count);
 			});
 		}
 	}
