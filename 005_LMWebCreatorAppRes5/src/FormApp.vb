@@ -2433,7 +2433,7 @@ Public Class FormApp
 
         HomeItem = New BradaFen.Windows.Forms.BarItem
         HomeItem.Name = "Home"
-        temponame = m_ResMan.GetString("RES_MENU_VIEW_BACK")
+        temponame = m_ResMan.GetString("RES_MENU_VIEW_HOME")
         HomeItem.Label = temponame
         HomeItem.ImageIndex = 1
         HomeItemCodeBind = New BradaFen.Windows.Forms.BarItemCodeBind

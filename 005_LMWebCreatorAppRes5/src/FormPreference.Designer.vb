@@ -368,14 +368,14 @@ Partial Class FormPreference
 		Me.Label23.Location = New System.Drawing.Point(8, 42)
 		Me.Label23.Size = New System.Drawing.Size(120, 16)
 		Me.Label23.Name = "Label23"
-		Me.Label23.Text = "Level (0 to 9):"
+		Me.Label23.Text = "Level (0 to 100):"
 		'
 		'NumericUpDownCompression
 		'
 		Me.NumericUpDownCompression.Location = New System.Drawing.Point(140, 40)
 		Me.NumericUpDownCompression.Size = New System.Drawing.Size(50, 20)
 		Me.NumericUpDownCompression.Name = "NumericUpDownCompression"
-		Me.NumericUpDownCompression.Maximum = New Decimal(New Integer() {9, 0, 0, 0})
+		Me.NumericUpDownCompression.Maximum = New Decimal(New Integer() {100, 0, 0, 0})
 		'
 		'Label24
 		'

@@ -4,19 +4,20 @@ Imports System.Runtime.CompilerServices
 Imports LMWebCreatorAppRes5
 Imports Microsoft.Win32
 
-Public Class AppStartTests
-    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+' What the tests that run the program share.
+Public MustInherit Class AppTests
+    Protected Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 
-    ' Title of the last modal window Answer closed.
-    Private Shared Answered As String
+    ' Title and text of the last modal window Answer closed.
+    Protected Shared Answered As String, Message As String
 
     ' Runs the test named in an application domain of its own, as a new process of the program
     ' would: the menu library keeps one manager per process. True in the test's own domain.
-    Private Shared Function Isolated(<CallerMemberName> Optional ByVal name As String = Nothing) As Boolean
+    Protected Function Isolated(<CallerMemberName> Optional ByVal name As String = Nothing) As Boolean
         If AppDomain.CurrentDomain.FriendlyName = "program" Then Return False
         Dim domain As AppDomain = AppDomain.CreateDomain("program", Nothing, AppDomain.CurrentDomain.SetupInformation)
         Try
-            CType(domain.CreateInstanceAndUnwrap(GetType(Runner).Assembly.FullName, GetType(Runner).FullName), Runner).Run(name)
+            CType(domain.CreateInstanceAndUnwrap(GetType(Runner).Assembly.FullName, GetType(Runner).FullName), Runner).Run(Me.GetType().FullName, name)
         Finally
             AppDomain.Unload(domain)
         End Try
@@ -25,9 +26,10 @@ Public Class AppStartTests
 
     Private Class Runner
         Inherits MarshalByRefObject
-        Public Sub Run(ByVal name As String)
+        Public Sub Run(ByVal type As String, ByVal name As String)
+            Dim t As Type = GetType(Runner).Assembly.GetType(type)
             Try
-                GetType(AppStartTests).GetMethod(name).Invoke(New AppStartTests, Nothing)
+                t.GetMethod(name).Invoke(Activator.CreateInstance(t), Nothing)
             Catch e As TargetInvocationException
                 ' The assertion's own exception cannot cross domains.
                 Throw New Exception(e.InnerException.ToString())
@@ -36,38 +38,49 @@ Public Class AppStartTests
     End Class
 
     ' Calls a handler of the program as its own events do.
-    Private Shared Function Run(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+    Protected Shared Function Run(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
         Return target.GetType().GetMethods(Flags).First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(target, args)
     End Function
 
-    Private Shared Function Field(ByVal target As Object, ByVal name As String) As Object
+    Protected Shared Function Field(ByVal target As Object, ByVal name As String) As Object
         Return target.GetType().GetField(name, Flags).GetValue(target)
     End Function
 
-    ' Answers the next modal window once it is up, as a user would: types the text into its
-    ' entry box (the engine's prompt or the file dialog), then presses the button.
-    Private Shared Sub Answer(ByVal button As String, Optional ByVal text As String = Nothing)
+    Private Shared Function All(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(All(x)))
+    End Function
+
+    ' Acts on the next modal window once it is up, as a user would; without a window manager
+    ' nothing activates the window, so this raises its activation first.
+    Protected Shared Sub OnModal(ByVal act As Action(Of Form))
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If Not f.Modal Then Continue For
-                                       timer.Dispose()
-                                       Answered = f.Text
-                                       For Each c As Control In f.Controls
-                                           If text IsNot Nothing AndAlso c.GetType() Is GetType(ComboBox) AndAlso (c.Name = "Value" OrElse c.Text = "") Then c.Text = text
-                                       Next
-                                       For Each c As Control In f.Controls
-                                           If TypeOf c Is Button AndAlso (c.Name = button OrElse c.Text.Replace("&", "") = button) Then CType(c, Button).PerformClick() : Return
-                                       Next
-                                       Return
-                                   Next
+                                   Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.Modal)
+                                   If f Is Nothing Then Return
+                                   timer.Dispose()
+                                   Run(f, "OnActivated", EventArgs.Empty)
+                                   act(f)
                                End Sub
         timer.Start()
     End Sub
 
+    ' Answers the next modal window: types the text into its entry box (the engine's prompt or
+    ' the file dialog), then presses the button.
+    Protected Shared Sub Answer(ByVal button As String, Optional ByVal text As String = Nothing)
+        OnModal(Sub(f)
+                    Answered = f.Text
+                    ' Mono's message box keeps its text in msgbox_text.
+                    Message = CStr(f.GetType().GetField("msgbox_text", Flags)?.GetValue(f))
+                    For Each c As Control In All(f)
+                        If text IsNot Nothing AndAlso c.GetType() Is GetType(ComboBox) AndAlso (c.Name = "Value" OrElse c.Text = "") Then c.Text = text
+                    Next
+                    CType(All(f).First(Function(c) TypeOf c Is Button AndAlso (c.Name = button OrElse c.Text.Replace("&", "") = button)), Button).PerformClick()
+                End Sub)
+    End Sub
+
     ' Starts the program as its Main does, pressing OK in the About box the demo licence shows.
     ' Without a window manager nothing activates the window, so the test raises the first activation.
-    Private Shared Function StartApp(Optional ByVal firstStart As Boolean = True) As FormApp
+    Protected Shared Function StartApp(Optional ByVal firstStart As Boolean = True) As FormApp
         If firstStart Then Registry.CurrentUser.DeleteSubKeyTree("Software\WebCreator", False)
         Answer("OK")
         Dim app As New FormApp
@@ -77,7 +90,7 @@ Public Class AppStartTests
     End Function
 
     ' File > New > Project, in a folder of its own; the program opens it.
-    Private Shared Function NewProject(ByVal app As FormApp) As String
+    Protected Shared Function NewProject(ByVal app As FormApp) As String
         Dim file As String = Path.Combine(Path.GetTempPath(), "lmtest" & Guid.NewGuid().ToString("N"), "Site.xsc")
         Answer("OK", file)
         Run(app, "NewProjectItem_Click", Nothing, Nothing)
@@ -85,17 +98,21 @@ Public Class AppStartTests
     End Function
 
     ' The designer's controls are Friend: read through their WithEvents properties.
-    Private Shared Function Ctl(ByVal target As Object, ByVal name As String) As Object
+    Protected Shared Function Ctl(ByVal target As Object, ByVal name As String) As Object
         Return target.GetType().GetProperty(name, Flags).GetValue(target, Nothing)
     End Function
 
-    Private Shared Function Doc(ByVal app As FormApp) As FormDocument
+    Protected Shared Function Doc(ByVal app As FormApp) As FormDocument
         Return CType(app.ActiveMdiChild, FormDocument)
     End Function
 
-    Private Shared Function RowNames(ByVal list As LMWebCreatorKernelRes5.LMCheckedListBox) As String
+    Protected Shared Function RowNames(ByVal list As LMWebCreatorKernelRes5.LMCheckedListBox) As String
         Return String.Join(",", Enumerable.Range(0, list.Items.Count).Select(Function(i) list.GetNameItem(i)))
     End Function
+End Class
+
+Public Class AppStartTests
+    Inherits AppTests
 
     <Fact>
     Public Sub StartShowsMenusToolbarsAndTheElementsWindow()
