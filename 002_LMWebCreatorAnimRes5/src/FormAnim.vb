@@ -16,11 +16,11 @@ Public Class FormAnim
         Public LongName As String
 
         ''' <summary>
-        ''' ShortName is the text after the last backslash: "C:\img\a.png" gives "a.png". A name
-        ''' with no backslash is used whole.
+        ''' ShortName is the text after the last directory separator: "/img/a.png" gives "a.png". A
+        ''' name with no separator is used whole.
         ''' </summary>
         Public Sub New(ByVal filename As String)
-            Dim Parts() As String = Split(filename, "\", -1, CompareMethod.Text)
+            Dim Parts() As String = Split(filename, IO.Path.DirectorySeparatorChar, -1, CompareMethod.Text)
 
             ShortName = Parts(UBound(Parts))
             LongName = filename

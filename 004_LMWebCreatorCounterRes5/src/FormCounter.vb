@@ -1,5 +1,3 @@
-Imports LMHypKernelWrp5
-
 ''' <summary>
 ''' Properties dialog for one counter element, with its general tab.
 ''' </summary>

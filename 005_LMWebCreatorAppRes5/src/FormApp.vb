@@ -294,6 +294,8 @@ Public Class FormApp
         Me.Top = topValue
         Me.Width = Bottom
         Me.Height = Right
+        ' The bounds are kept as saved: no font scaling when the form loads.
+        Me.AutoScale = False
         ' The maximized flag is applied on first activation, not here.
         globalmax = max
         ' These two lines override the states just restored from the saved bar data. Both options
@@ -1314,7 +1316,12 @@ Public Class FormApp
         url = m_ResMan.GetString("RES_URLFAQ")
         Dim p As Process
         p = New Process()
-        p.Start(url)
+        Try
+            p.Start(url)
+        Catch ex As Win32Exception
+            ' Where the system takes no address, the desktop's opener does.
+            p.Start("xdg-open", url)
+        End Try
     End Sub
 
     Private Sub CheckForUpdatesItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -1323,7 +1330,12 @@ Public Class FormApp
         url = m_ResMan.GetString("RES_URLUPDATES")
         Dim p As Process
         p = New Process()
-        p.Start(url)
+        Try
+            p.Start(url)
+        Catch ex As Win32Exception
+            ' Where the system takes no address, the desktop's opener does.
+            p.Start("xdg-open", url)
+        End Try
     End Sub
 
     ''' <summary>
@@ -1349,6 +1361,8 @@ Public Class FormApp
     End Sub
 
     Private Sub FormApp_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        ' A document that cancelled its close keeps the program running.
+        If e.Cancel Then Return
         ' Bar state is saved first, while the bars and check items still exist.
         SaveCoolbarsState()
         m_apputil.StopHookingBackground()

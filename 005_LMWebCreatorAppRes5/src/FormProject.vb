@@ -51,7 +51,7 @@ Public Class FormProject
         project.GetMetatag(metatag)
 		OpenFile.m_kernel = m_kernel
 		Dim arrayFileName() As String
-		' Keep only the part after the last backslash: "C:\web\site.prj" shows "site.prj".
+		' Keep only the part after the last directory separator: "/web/site.prj" shows "site.prj".
 		arrayFileName = Split(project.filename, IO.Path.DirectorySeparatorChar, -1, CompareMethod.Text)
 		Dim FileName = arrayFileName(UBound(arrayFileName))
 		Me.Text &= " (" & FileName & ")"

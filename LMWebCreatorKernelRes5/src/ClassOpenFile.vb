@@ -1,6 +1,3 @@
-Imports LMHypKernelWrp5
-Imports System.IO
-
 ''' <summary>
 ''' Open-file dialogs by kind of file. Each starts in the folder the kernel keeps for its kind and
 ''' stores the folder of the chosen file back. Cancel gives back the current value.

@@ -1,5 +1,3 @@
-Imports LMHypKernelWrp5
-
 ''' <summary>
 ''' Action tab of an element's dialog: the action bound to each of the element's events, and its
 ''' tooltip. Edits are kept here until OK writes them to the element.

@@ -1,5 +1,3 @@
-Imports LMHypKernelWrp5
-
 ''' <summary>
 ''' Link tab of an element's dialog: the page file or address the element's branch goes to,
 ''' written to the branch as it is edited.

@@ -1,5 +1,3 @@
-Imports LMHypKernelWrp5
-
 ''' <summary>
 ''' General tab of an element's dialog: the element's name, position and size, written to the
 ''' element (by late binding) as they are edited.

@@ -1,5 +1,3 @@
-Imports LMHypKernelWrp5
-
 ''' <summary>
 ''' Small dialogs shared by the program's forms.
 ''' </summary>

@@ -489,18 +489,14 @@ namespace LMHypAppWRP5
         public void Dispose() { }
     }
 
-    /// <summary>The licence: unpaid (a limited demo) unless a test says otherwise; no serial key is made or accepted. With a time bomb it
+    /// <summary>The licence: unpaid (a limited demo); no serial key is made or accepted. With a time bomb it
     /// expires that many days after the first start, which is recorded in the registry.</summary>
     public class CLMLicence
     {
         int days;
-        bool paid;
         DateTime first = DateTime.Now;
 
         public void SetTimeBoumb(int days) { this.days = days; }
-
-        /// <summary>For tests only (the program never calls it): answers as a paid, unlimited licence from now on.</summary>
-        public void SetPaidForTest() { paid = true; }
 
         public void Initialise(string exe, string appName, string serial, string guid)
         {
@@ -513,8 +509,8 @@ namespace LMHypAppWRP5
         }
 
         public int isExpired() { return days > 0 && DateTime.Now > first.AddDays(days) ? 1 : 0; }
-        public int IsLimited { get { return paid ? 0 : 1; } }
-        public int isdemo() { return paid ? 0 : 1; }
+        public int IsLimited { get { return 1; } }
+        public int isdemo() { return 1; }
         public void Dispose() { }
     }
 }

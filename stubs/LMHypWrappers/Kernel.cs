@@ -380,6 +380,7 @@ namespace LMHypKernelWrp5
             string none = null;
             DialogResult r = Ask.Show(View, "Save the changes to the page " + Title + "?", ref none, null, DialogResult.Yes, DialogResult.No, DialogResult.Cancel);
             if (r == DialogResult.Yes) SavePage();
+            else if (r == DialogResult.No) Dirty = false; // No is the answer for these changes: it is not asked again
             return r == DialogResult.Yes ? 1 : r == DialogResult.No ? 2 : 0;
         }
 
@@ -682,6 +683,7 @@ namespace LMHypKernelWrp5
 
         public void KeyPress(int key, int shift, int alt, int ctrl)
         {
+            key &= (int)Keys.KeyCode; // the modifiers come as their own arguments
             if (key == 27 && drag != null) { Restore(drag); drag = null; Invalidate(); }
             else if (key == 46 && Mode == 2) DeleteClick();
             else if (key >= 0x25 && key <= 0x28 && Mode == 2 && Movable().Count > 0)

@@ -228,6 +228,38 @@ namespace BradaFen.Tests
 		}
 
 		[Fact]
+		public void BarsTakeNoInputWhileAModalDialogIsUp()
+		{
+			OnUi(w =>
+			{
+				var clicked = new ArrayList();
+				Bar file = w.Bar(new Bar { UIVisible = false }, "&File", Point.Empty, w.Item(new BarItem { Shortcut = Shortcut.CtrlO }, "Open", clicked));
+				Bar menu = w.Bar(new MenuBar(), "Menu", Point.Empty, file);
+				menu.Visible = true;
+				w.Show();
+				Action ctrlO = () => { Key(0x100, Keys.ControlKey); Press(Keys.O); Key(0x101, Keys.ControlKey); };
+				int popups = -1;
+				using (var dialog = new Form())
+				{
+					var timer = new System.Windows.Forms.Timer { Interval = 50, Enabled = true };
+					timer.Tick += delegate
+					{
+						timer.Dispose();
+						ctrlO();
+						Click(ControlOf(menu, file));
+						popups = WINAPI.TopLevels.OfType<PopupBarContainerControl>().Count(p => p.Visible);
+						dialog.Close();
+					};
+					dialog.ShowDialog(w.Form);
+				}
+				Assert.Equal(0, popups);
+				Assert.Empty(clicked);
+				ctrlO();
+				Assert.Equal(new[] { "Open" }, clicked.ToArray());
+			});
+		}
+
+		[Fact]
 		public void CodeBindsReachItemsByName()
 		{
 			OnUi(w =>

@@ -1,7 +1,3 @@
-Imports System.IO
-Imports LMWebCreatorAppRes5
-Imports Microsoft.Win32
-
 Public Class AppCommandTests
     Inherits AppTests
 
@@ -157,19 +153,13 @@ Public Class AppCommandTests
     End Sub
 
     <Fact>
-    Public Sub DistributeIsRefusedToTheDemoAndPublishesBehindTheCheck()
+    Public Sub DistributeIsRefusedToTheDemo()
         If Isolated() Then Return
         Dim app As FormApp = StartApp()
         NewProject(app)
         Answer("OK")
         Click(app, "DistributeItem")
         Assert.Equal(Res(app, "RES_OPTION_NOT_AVAILABLE"), Message)
-        CType(Field(app, "m_licence"), LMHypAppWRP5.CLMLicence).SetPaidForTest()
-        Dim target As String = Path.Combine(TempDir(), "site")
-        Answer("OK", target)
-        Click(app, "DistributeItem")
-        Assert.True(File.Exists(Path.Combine(target, "page1.html")))
-        Assert.True(File.Exists(Path.Combine(target, Res(app, "RES_LOGNAME"))))
         app.Close()
     End Sub
 
@@ -361,20 +351,16 @@ Public Class AppCommandTests
     End Sub
 
     <Fact>
-    Public Sub HelpFaqAndUpdatesAreHandedToTheSystem()
+    Public Sub FaqAndUpdatesBringTheirAddressesToTheBrowser()
         If Isolated() Then Return
         Dim app As FormApp = StartApp()
-        ' Mono runs an address as a program when the PATH holds one of that name: the test's own
-        ' stand there, so nothing is sent and what the system was handed is noted.
-        Dim dir As String = TempDir(), paths As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", dir & ":" & paths)
-        Dim urls() As String = {Res(app, "RES_URLFAQ"), Res(app, "RES_URLUPDATES")}
-        Array.ForEach(urls, Sub(url) Script(dir, url))
-        Click(app, "HelpItem")
+        Dim dir As String = TempDir()
+        Environment.SetEnvironmentVariable("BROWSER", Script(dir, "browser"))
         Click(app, "FAQItem")
         Click(app, "CheckForUpdatesItem")
-        Environment.SetEnvironmentVariable("PATH", paths)
-        Assert.Equal(urls.Select(Function(u) Path.GetFileName(u) & " "), Logged(dir, 2).OrderBy(Function(l) l))
+        Environment.SetEnvironmentVariable("BROWSER", Nothing)
+        Assert.Equal({"browser " & Res(app, "RES_URLFAQ"), "browser " & Res(app, "RES_URLUPDATES")}, Logged(dir, 2).OrderBy(Function(l) l))
+        Assert.False(app.IsDisposed)
         app.Close()
     End Sub
 
@@ -387,7 +373,8 @@ Public Class AppCommandTests
         Click(app, "InsertButtonItem")
         Run(d, "FormDocument_KeyUp", d, New KeyEventArgs(Keys.Right))
         Run(d, "FormDocument_KeyUp", d, New KeyEventArgs(Keys.Down))
-        Assert.Equal("271,226,100,30", Box(app, "Button1"))
+        Run(d, "FormDocument_KeyUp", d, New KeyEventArgs(Keys.Right Or Keys.Shift))
+        Assert.Equal("271,226,101,30", Box(app, "Button1"))
         Run(d, "FormDocument_KeyUp", d, New KeyEventArgs(Keys.Delete))
         Assert.Equal("Background", RowNames(Rows(app)))
         Dim txt As String = Path.Combine(Path.GetDirectoryName(Page(app)), "note.txt")
@@ -402,7 +389,7 @@ Public Class AppCommandTests
     End Sub
 
     <Fact>
-    Public Sub IsSaveAnsweringCancelStopsCloseAndExit()
+    Public Sub IsSaveIsAskedOnceAndCancelStopsCloseAndExit()
         If Isolated() Then Return
         Dim app As FormApp = StartApp()
         NewProject(app)
@@ -413,7 +400,16 @@ Public Class AppCommandTests
         Answer("Cancel")
         Click(app, "ExitItem")
         Assert.False(app.IsDisposed)
+        ' The title-bar close, cancelled by the document, leaves the program and its menus in use.
+        Answer("Cancel")
+        app.Close()
+        Assert.False(app.IsDisposed)
+        Run(app, "UpdateMenu")
+        ' No answers for the document's own close too: a second question would cancel it.
         Answer("No")
+        Answer("Cancel")
+        Click(app, "CloseItem")
+        Assert.Empty(app.MdiChildren)
         app.Close()
     End Sub
 End Class

@@ -1,9 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports System.Runtime.CompilerServices
-Imports LMWebCreatorAppRes5
-Imports Microsoft.Win32
-
 ' What the tests that run the program share.
 Public MustInherit Class AppTests
     Protected Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
@@ -221,9 +215,7 @@ Public Class AppStartTests
     Public Sub NextStartRestoresLayoutAndBounds()
         Dim app As FormApp = StartApp(False)
         Assert.True(CType(Field(app, "Toolbar"), BradaFen.Windows.Forms.Bar).Visible)
-        ' Mono's font-based autoscale widens the form when it loads; location and height are kept.
-        Assert.Equal(New Point(30, 40), app.Location)
-        Assert.Equal(500, app.Height)
+        Assert.Equal(New Rectangle(30, 40, 700, 500), app.Bounds)
         app.Close()
     End Sub
 

@@ -1,9 +1,3 @@
-Imports System.IO
-Imports LMHypKernelWrp5
-Imports LMHypAnimWRP5
-Imports LMHypSoundWRP5
-Imports LMHypAppWRP5
-
 ' The dialogs are driven through the open forms, which every test class shares.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -129,12 +123,13 @@ Public Class PluginTests
     <Fact>
     Public Sub AnimationDialogKeepsTheImagesInTheOrderShownAndCancelReturnsFalse()
         Dim anim As CLMAnim = NewElement(New CLMKernel, "LMFLC", Function(f) CType(f, LMWebCreatorAnimRes5.FormAnim).m_anim)
-        Dim plugin As New LMWebCreatorAnimRes5.ComClass, files() As String
+        Dim plugin As New LMWebCreatorAnimRes5.ComClass, files() As String, shown As String = Nothing
         anim.isIAnim = True
-        anim.SetListAnimFilenames({"a.gif", "b.gif", "c.gif"})
+        anim.SetListAnimFilenames({"/img/a.gif", "/img/b.gif", "/img/c.gif"})
         Assert.True(Execute(plugin, anim, Sub(f)
             ShowTab(f, "TabAnim")
             Dim list As ListBox = Child(f, "lbImages")
+            shown = String.Join(",", list.Items.Cast(Of Object)())
             list.SelectedIndex = 2
             Click(f, "butMoveUp")
             list.SelectedIndex = 0
@@ -144,7 +139,8 @@ Public Class PluginTests
             Click(f, "ButOk")
         End Sub))
         anim.GetListAnimFilenames(files)
-        Assert.Equal({"c.gif", "b.gif"}, files)
+        Assert.Equal("a.gif,b.gif,c.gif", shown)
+        Assert.Equal({"/img/c.gif", "/img/b.gif"}, files)
         Assert.Equal(2.0, anim.FramesBySec)
         Assert.False(Execute(plugin, anim, Sub(f) Click(f, "ButCancel")))
     End Sub
