@@ -103,6 +103,8 @@ namespace BradaFen.Example
 			text.Multiline = true;
 			text.Dock = DockStyle.Fill;
 			text.Text = "Right-click for the Edit menu.";
+			// Ctrl+X, Ctrl+C and Ctrl+V are the Edit items' shortcuts: the text box leaves them to the items.
+			text.KeyDown += delegate(object sender, KeyEventArgs e) { e.Handled = e.Control && (e.KeyCode == Keys.X || e.KeyCode == Keys.C || e.KeyCode == Keys.V); };
 			child.Controls.Add(text);
 			bars.SetCoolContext(text, bars.Bars["&Edit"]);
 			child.Show();

@@ -278,6 +278,17 @@ namespace BradaFen.Windows.Forms
 		}
 
 		/// <summary>
+		/// The press a customize drag started with reaches the control after the drag, which took
+		/// its release: the control keeps no mouse capture, or the next press would go to it.
+		/// </summary>
+		protected override void OnMouseDown(MouseEventArgs e)
+		{
+			base.OnMouseDown(e);
+			if(InCustomizeMode)
+				Capture = false;
+		}
+
+		/// <summary>
 		/// A release over the item clicks it when it was pressed there, or anywhere in a popup,
 		/// where the press may have started on the item that opened it.
 		/// </summary>

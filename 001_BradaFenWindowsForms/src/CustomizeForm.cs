@@ -17,7 +17,6 @@ namespace BradaFen.Windows.Forms
 		private Panel commandsPanel = new Panel();
 		private CommandsBar commands = null;
 		private CheckBox largeImages = new CheckBox(), toolTips = new CheckBox(), shortcuts = new CheckBox();
-		private ComboBox skins = new ComboBox();
 
 		public static Form GetDefaultForm(IBarManager manager)
 		{
@@ -60,14 +59,6 @@ namespace BradaFen.Windows.Forms
 			largeImages.Text = CoolBarsCore.GetString("LargeIcons");
 			toolTips.Text = CoolBarsCore.GetString("ShowToolTips");
 			shortcuts.Text = CoolBarsCore.GetString("ShowShortcutInToolTips");
-			Label look = new Label();
-			look.Text = CoolBarsCore.GetString("Skin");
-			look.Bounds = new Rectangle(8, y + 4, 60, 20);
-			page.Controls.Add(look);
-			skins.DropDownStyle = ComboBoxStyle.DropDownList;
-			skins.Bounds = new Rectangle(70, y, 200, 20);
-			skins.SelectedIndexChanged += new EventHandler(OnOptionChanged);
-			page.Controls.Add(skins);
 		}
 
 		private static TabPage Page(TabControl tabs, string name)
@@ -77,13 +68,19 @@ namespace BradaFen.Windows.Forms
 			return page;
 		}
 
-		/// <summary>Shown, it lists the bars, the commands and the options as they are now.</summary>
+		/// <summary>
+		/// Shown, it lists the bars, the commands and the options as they are now. Hidden, it drops
+		/// the commands list, whose controls are of the skin they were built in.
+		/// </summary>
 		protected override void OnVisibleChanged(EventArgs e)
 		{
 			base.OnVisibleChanged(e);
 			CoolBarsCore.SetCustomizeMode(Visible);
 			if(!Visible)
+			{
+				commands.Dispose();
 				return;
+			}
 			bars.Items.Clear();
 			foreach(IBar bar in manager.Bars)
 				if(bar.UIVisible)
@@ -93,17 +90,11 @@ namespace BradaFen.Windows.Forms
 			largeImages.Checked = manager.ShowLargeImages;
 			toolTips.Checked = manager.ShowToolTips;
 			shortcuts.Checked = manager.ShowShortcutInToolTips;
-			skins.Items.Clear();
-			foreach(ISkin skin in manager.Skins)
-				skins.Items.Add(new SkinEntry(skin));
-			skins.SelectedIndex = manager.Skins.IndexOf(manager.Skin);
 		}
 
 		/// <summary>The named commands, built-in ones (named "__...") left out but the separator.</summary>
 		private void ListCommands()
 		{
-			if(commands != null)
-				commands.Dispose();
 			commands = new CommandsBar();
 			commands.Behavior = manager.DefaultPopupBarBehavior;
 			foreach(IBarItem item in manager.BarItems)
@@ -128,11 +119,6 @@ namespace BradaFen.Windows.Forms
 				manager.ShowToolTips = toolTips.Checked;
 			else if(sender == shortcuts)
 				manager.ShowShortcutInToolTips = shortcuts.Checked;
-			else if(manager.Skin != ((SkinEntry)skins.SelectedItem).Skin)
-			{
-				manager.Skin = ((SkinEntry)skins.SelectedItem).Skin;
-				ListCommands();
-			}
 		}
 
 		protected override void OnFormClosing(FormClosingEventArgs e)
@@ -150,13 +136,6 @@ namespace BradaFen.Windows.Forms
 			public IBar Bar;
 			public BarEntry(IBar bar) { Bar = bar; }
 			public override string ToString() { return Bar.Label.Replace("&", ""); }
-		}
-
-		private class SkinEntry
-		{
-			public ISkin Skin;
-			public SkinEntry(ISkin skin) { Skin = skin; }
-			public override string ToString() { return Skin.Name; }
 		}
 
 		/// <summary>The bar listing the commands to drag onto bars: they are copied, never moved.</summary>

@@ -76,11 +76,12 @@ namespace BradaFen.Windows.Forms
 				this.Visible = true;
 				if(this.Parent == null)
 				{
+					// Looked up before this container joins the form, where it would find itself.
+					Control dockBefore = bar.DockBefore;
+					Control dockAfter = bar.DockAfter;
 					this.Parent = BarManager.MainForm;
 
 					int orderIndex = 0;
-					Control dockBefore = bar.DockBefore;
-					Control dockAfter = bar.DockAfter;
 					if(dockBefore != null)
 					{
 						// Docking z-order: a higher child index is laid out earlier, so one past

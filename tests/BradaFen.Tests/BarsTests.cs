@@ -498,6 +498,23 @@ namespace BradaFen.Tests
 		}
 
 		[Fact]
+		public void TheSkinSwitchesAfterTheCustomizeDialogIsClosed()
+		{
+			OnUi(w =>
+			{
+				w.Bars.NormalImages.Images.Add(new Bitmap(16, 16));
+				var tools = w.Bar(new ToolBar(), "Tools", Point.Empty, w.Item(new BarItem { ImageIndex = 0 }, "Cut", new ArrayList()));
+				tools.Visible = true;
+				w.Show();
+				w.Bars.BarItems["__DefaultCustomize"].FireClick();
+				w.Bars.CustomizeForm.Close();
+				w.Bars.Skin = w.Bars.Skins[1];
+				w.Bars.Skin = w.Bars.Skins[0];
+				Assert.StartsWith("WinXP", tools.BarControl.GetType().Name);
+			});
+		}
+
+		[Fact]
 		public void TheLayoutComesBackFromTheRegistry()
 		{
 			OnUi(w =>
@@ -542,6 +559,21 @@ namespace BradaFen.Tests
 				Assert.Equal(DockStyle.Bottom, tools.BarControl.Parent.Dock);
 				Assert.Equal(status.Top, tools.BarControl.Parent.Bottom);
 				Assert.Equal(w.Form.ClientSize.Height, status.Bottom);
+			});
+		}
+
+		[Fact]
+		public void ABarRestoredAtTheBottomEdgeComesBackAboveTheStatusBar()
+		{
+			OnUi(w =>
+			{
+				var status = new CoolStatusBar();
+				w.Form.Controls.Add(status);
+				w.Show();
+				// As FormApp restores its toolbars: the places first, Visible last.
+				var tools = w.Bar(new ToolBar { DockStyle = DockStyle.Bottom }, "Tools", Point.Empty, w.Item(new BarItem(), "Bold", new ArrayList()));
+				tools.Visible = true;
+				Assert.Equal(status.Top, tools.BarControl.Parent.Bottom);
 			});
 		}
 
