@@ -369,7 +369,7 @@ Public Class FormAnim
 err_handle:
         ans = MsgBox(ResMan.GetString("RES_ANIM_BAD_IMG_PER_SEC"), MsgBoxStyle.OKCancel, ResMan.GetString("RES_ERROR"))
         If ans = vbCancel Then
-            txtImagesRate.Undo()
+            txtImagesRate.Text = If(m_anim.FramesBySec = 0, 1, 1 / m_anim.FramesBySec)
         Else
             ' Cancelling validation keeps focus in the box until the value parses; Cancel in the
             ' message box restores the previous text instead.

@@ -692,6 +692,8 @@ Public Class FormApp
         newchild.SetPreference(m_preference)
         newchild.InitLibrairies()
         newchild.MdiParent = Me
+        ' Mono raises no MdiChildActivate for the window left active when the active one closes.
+        AddHandler newchild.Closed, AddressOf FormApp_MdiChildActivate
         newchild.m_isdemo = m_licence.isdemo()
 
         newchild.Show()
@@ -1028,6 +1030,7 @@ Public Class FormApp
         newchild.InitLibrairies()
 
         newchild.MdiParent = Me
+        AddHandler newchild.Closed, AddressOf FormApp_MdiChildActivate
         newchild.m_isdemo = m_licence.isdemo()
         newchild.Left = -1000
         newchild.Show()
@@ -1438,6 +1441,18 @@ Public Class FormApp
             MenuItemProjectProperties.Enabled = True
         End If
     End Sub
+
+    ' Under Mono the form's context menu takes every key typed in the window, shown or not, and
+    ' an Alt+key then arrows open a submenu of a menu never shown. The keys pass it by; a shown
+    ' menu still takes them as the form's active menu.
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        Me.ContextMenu = Nothing
+        Try
+            Return MyBase.ProcessCmdKey(msg, keyData)
+        Finally
+            Me.ContextMenu = ContextMenuApp
+        End Try
+    End Function
 
     Private Sub MenuItemNewProjects_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemNewProjects.Click
         ' The context menu items reuse the bar handlers, so both paths behave the same.

@@ -99,7 +99,7 @@ namespace LMHypAppWRP5
             while (Directory.Exists(Path.Combine(CLMKernel.Norm(dir), "Project" + n))) n++;
             string file = Path.Combine(CLMKernel.Norm(dir), "Project" + n, "Project" + n + ".xsc");
             if (Ask.Show(null, "File of the new project:", ref file, null, DialogResult.OK, DialogResult.Cancel) != DialogResult.OK || file.Trim() == "") return 0;
-            filename = Path.ChangeExtension(file.Trim(), ".xsc");
+            filename = Path.GetFullPath(Path.ChangeExtension(CLMKernel.Norm(file.Trim()), ".xsc"));
             Directory.CreateDirectory(Dir);
             FirstPageFilename = Path.Combine(Dir, "page1.pag");
             player.CaptionTitle = Path.GetFileNameWithoutExtension(filename);

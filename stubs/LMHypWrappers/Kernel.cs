@@ -332,11 +332,13 @@ namespace LMHypKernelWrp5
 
         void Restore(string text)
         {
-            string[] names = sel.Select(o => o.ObjectName).ToArray();
+            // An element keeps its name when moved in the order and its place when renamed.
+            var old = Objects;
+            var chosen = sel.ToList();
             Objects = ReadPage(text, out Title);
             foreach (CLMObject o in Objects) o.Kernel = this;
             sel.Clear();
-            sel.AddRange(Objects.Where(o => names.Contains(o.ObjectName)));
+            sel.AddRange(chosen.Select(c => Objects.FirstOrDefault(o => o.ObjectName == c.ObjectName) ?? Objects.ElementAtOrDefault(old.IndexOf(c))).Where(o => o != null).Distinct());
         }
 
         internal void Load(string file, bool remember)
@@ -552,7 +554,7 @@ namespace LMHypKernelWrp5
             o.Kernel = this;
             if (o.w == 0) { int w = 0, h = 0, x = 0, y = 0; o.GetDefaultWH(ref w, ref h); GetDefaultPosition(ref x, ref y, w, h); o.x = x; o.y = y; o.w = w; o.h = h; }
             Objects.Add(o);
-            if (dialog && !OpenDialog(o)) { Restore(before); Invalidate(); return; }
+            if (dialog && !OpenDialog(o)) { Restore(before); Invalidate(); Raise(ElementModified); return; }
             undo.Add(before);
             Done();
             Select(new[] { o });
@@ -571,7 +573,7 @@ namespace LMHypKernelWrp5
                 ok = Ask.Show(View, o.TypeCode == "LMTXT" ? "Text:" : o.TypeCode == "LMBUT" ? "Caption:" : "Image file:", ref value, null, DialogResult.OK, DialogResult.Cancel) == DialogResult.OK;
                 if (ok) o.Source = value;
             }
-            if (!ok) { Restore(before); Invalidate(); return; }
+            if (!ok) { Restore(before); Invalidate(); Raise(ElementModified); return; }
             undo.Add(before);
             Done();
         }

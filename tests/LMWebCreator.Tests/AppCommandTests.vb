@@ -244,6 +244,14 @@ Public Class AppCommandTests
         Answer("ButOk")
         Click(app, "ElementsPropertiesItem")
         Assert.EndsWith("(Counter1)", Answered)
+        ' Cancel after a rename gives the page back with the element still selected.
+        OnModal(Sub(f)
+                    f.Controls.Find("txtName", True)(0).Text = "Visits"
+                    CType(f.Controls.Find("ButCancel", True)(0), Button).PerformClick()
+                End Sub)
+        Click(app, "ElementsPropertiesItem")
+        Assert.Equal(1, Doc(app).m_kernel.GetNSelect())
+        Assert.Equal("Counter1", RowNames(Rows(app)).Split(","c)(0))
         Answer("No")
         app.Close()
     End Sub
@@ -385,6 +393,20 @@ Public Class AppCommandTests
         Run(d, "panelPlay_DragDrop", d, e)
         Assert.Equal("Text1,Background", RowNames(Rows(app)))
         Answer("No")
+        app.Close()
+    End Sub
+
+    <Fact>
+    Public Sub KeysTypedOnAPagePassTheContextMenuBy()
+        If Isolated() Then Return
+        Dim app As FormApp = StartApp()
+        NewProject(app)
+        ' Alt+Down, Down, Right, as the page's focused tabs hand them up to the main window.
+        Dim tabs As Control = Ctl(Doc(app), "tabControl1")
+        For Each key As Keys In {Keys.Alt Or Keys.Down, Keys.Down, Keys.Right}
+            Run(tabs, "ProcessCmdKey", Windows.Forms.Message.Create(tabs.Handle, If(key = Keys.Down Or key = Keys.Right, &H100, &H104), New IntPtr(CInt(key And Keys.KeyCode)), IntPtr.Zero), key)
+        Next
+        Assert.Same(Ctl(app, "ContextMenuApp"), app.ContextMenu)
         app.Close()
     End Sub
 

@@ -131,6 +131,14 @@ Public Class AppStartTests
         Assert.Equal(file, Doc(app).m_project.filename)
         Assert.Same(Ctl(Doc(app), "tabEdit"), Doc(app).m_lastTab)
         Assert.Equal(1, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)
+        ' A bare name makes the project in the working folder.
+        Dim folder As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(file), "work")).FullName
+        Answer("OK", "Project2")
+        Run(app, "NewProjectItem_Click", Nothing, Nothing)
+        Assert.Equal(Path.Combine(Environment.CurrentDirectory, "Project2.xsc"), Doc(app).m_project.filename)
+        Environment.CurrentDirectory = folder
+        Assert.Equal(1, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)
         app.Close()
     End Sub
 
@@ -175,12 +183,18 @@ Public Class AppStartTests
     Public Sub SaveWritesThePageAndCloseClosesTheProject()
         If Isolated() Then Return
         Dim app As FormApp = StartApp()
+        Dim file As String = NewProject(app)
         NewProject(app)
         Dim page As String = Doc(app).m_kernel.GetCurrentPageFilename()
         Doc(app).MenuItemAddButton_Click(Nothing, Nothing)
         Assert.DoesNotContain("Button1", IO.File.ReadAllText(page))
         Run(app, "SaveItem_Click", Nothing, Nothing)
         Assert.Contains("Button1", IO.File.ReadAllText(page))
+        Run(app, "CloseItem_Click", Nothing, Nothing)
+        ' The lists show the pages and elements of the project left.
+        Assert.Equal(file, Doc(app).m_project.filename)
+        Assert.Equal(1, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)
+        Assert.Equal("Background", RowNames(Ctl(app.m_FormToolbarElements, "ListBoxObjects")))
         Run(app, "CloseItem_Click", Nothing, Nothing)
         Assert.Empty(app.MdiChildren)
         Assert.Equal(0, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)

@@ -162,8 +162,10 @@ Public Class PluginTests
                                    End Sub
             Click(f, "ButOk")
             timer.Dispose()
+            ' Cancel in the message shows the rate the element keeps.
+            boxes.Add(Child(f, "txtImagesRate").Text)
         End Sub)
-        Assert.Equal({"Error", "Error"}, boxes)
+        Assert.Equal({"Error", "Error", "1"}, boxes)
         Assert.Equal(1, anim.nLoop)
         Assert.Equal(1.0, anim.FramesBySec)
     End Sub
