@@ -554,7 +554,7 @@ namespace LMHypKernelWrp5
             o.Kernel = this;
             if (o.w == 0) { int w = 0, h = 0, x = 0, y = 0; o.GetDefaultWH(ref w, ref h); GetDefaultPosition(ref x, ref y, w, h); o.x = x; o.y = y; o.w = w; o.h = h; }
             Objects.Add(o);
-            if (dialog && !OpenDialog(o)) { Restore(before); Invalidate(); Raise(ElementModified); return; }
+            if (dialog && !OpenDialog(o)) { Restore(before); Invalidate(); return; }
             undo.Add(before);
             Done();
             Select(new[] { o });

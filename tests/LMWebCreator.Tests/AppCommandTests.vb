@@ -404,7 +404,7 @@ Public Class AppCommandTests
         ' Alt+Down, Down, Right, as the page's focused tabs hand them up to the main window.
         Dim tabs As Control = Ctl(Doc(app), "tabControl1")
         For Each key As Keys In {Keys.Alt Or Keys.Down, Keys.Down, Keys.Right}
-            Run(tabs, "ProcessCmdKey", Windows.Forms.Message.Create(tabs.Handle, If(key = Keys.Down Or key = Keys.Right, &H100, &H104), New IntPtr(CInt(key And Keys.KeyCode)), IntPtr.Zero), key)
+            Run(tabs, "ProcessCmdKey", Windows.Forms.Message.Create(tabs.Handle, If(key.HasFlag(Keys.Alt), &H104, &H100), New IntPtr(CInt(key And Keys.KeyCode)), IntPtr.Zero), key)
         Next
         Assert.Same(Ctl(app, "ContextMenuApp"), app.ContextMenu)
         app.Close()

@@ -133,11 +133,12 @@ Public Class AppStartTests
         Assert.Equal(1, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)
         ' A bare name makes the project in the working folder.
         Dim folder As String = Environment.CurrentDirectory
-        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(file), "work")).FullName
+        Dim work As String = Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(file), "work")).FullName
+        Environment.CurrentDirectory = work
         Answer("OK", "Project2")
         Run(app, "NewProjectItem_Click", Nothing, Nothing)
-        Assert.Equal(Path.Combine(Environment.CurrentDirectory, "Project2.xsc"), Doc(app).m_project.filename)
         Environment.CurrentDirectory = folder
+        Assert.Equal(Path.Combine(work, "Project2.xsc"), Doc(app).m_project.filename)
         Assert.Equal(1, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)
         app.Close()
     End Sub
