@@ -763,8 +763,6 @@ Partial Public Class FormDocument
             Return
         End If
 
-        m_formapp.m_FormToolbarElements.ClearPagesList()
-        m_formapp.m_FormToolbarElements.ClearList()
         Dim rep As Object
         ' The save prompt appears only when undo is available. A reply of 0 cancels the close.
         If m_kernel.IsUndoEnable() = 1 Then
@@ -774,6 +772,11 @@ Partial Public Class FormDocument
                 Return
             End If
         End If
+
+        ' The lists are emptied once the question is answered: its close enables the tool window
+        ' again, which reloads them from this document.
+        m_formapp.m_FormToolbarElements.ClearPagesList()
+        m_formapp.m_FormToolbarElements.ClearList()
 
         ' Cleanup order: Escape is sent to the kernel, its libraries are freed, events are
         ' deactivated and the selection is cleared, all before project and document are disposed.

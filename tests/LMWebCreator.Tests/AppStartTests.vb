@@ -196,9 +196,16 @@ Public Class AppStartTests
         Assert.Equal(file, Doc(app).m_project.filename)
         Assert.Equal(1, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)
         Assert.Equal("Background", RowNames(Ctl(app.m_FormToolbarElements, "ListBoxObjects")))
-        Run(app, "CloseItem_Click", Nothing, Nothing)
+        ' The close box on a changed project: Cancel keeps it listed, No closes it and empties the lists.
+        Doc(app).MenuItemAddButton_Click(Nothing, Nothing)
+        Answer("Cancel")
+        Doc(app).Close()
+        Assert.Equal("Button1,Background", RowNames(Ctl(app.m_FormToolbarElements, "ListBoxObjects")))
+        Answer("No")
+        Doc(app).Close()
         Assert.Empty(app.MdiChildren)
         Assert.Equal(0, Ctl(app.m_FormToolbarElements, "ListBoxPages").Items.Count)
+        Assert.Equal("", RowNames(Ctl(app.m_FormToolbarElements, "ListBoxObjects")))
         app.Close()
     End Sub
 
