@@ -1317,6 +1317,10 @@ Public Class FormApp
     Private Sub FAQItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim url As Object
         url = m_ResMan.GetString("RES_URLFAQ")
+        StartAddress(url)
+    End Sub
+
+    Private Sub StartAddress(ByVal url As Object)
         Dim p As Process
         p = New Process()
         Try
@@ -1331,14 +1335,7 @@ Public Class FormApp
         Dim url As Object
 
         url = m_ResMan.GetString("RES_URLUPDATES")
-        Dim p As Process
-        p = New Process()
-        Try
-            p.Start(url)
-        Catch ex As Win32Exception
-            ' Where the system takes no address, the desktop's opener does.
-            p.Start("xdg-open", url)
-        End Try
+        StartAddress(url)
     End Sub
 
     ''' <summary>
