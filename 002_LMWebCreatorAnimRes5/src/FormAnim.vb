@@ -613,7 +613,7 @@ err_handle:
         Exit Sub
 
 err_handle:
-        ans = MsgBox(ResMan.GetString("RES_ANIM_BAD_NB_LOOPS"), MsgBoxStyle.Exclamation, ResMan.GetString("RES_ERROR"))
+        ans = MsgBox(ResMan.GetString("RES_ANIM_BAD_NB_LOOPS"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, ResMan.GetString("RES_ERROR"))
         If ans = vbCancel Then
             txtNLoop.Undo()
         Else

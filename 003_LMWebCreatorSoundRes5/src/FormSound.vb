@@ -144,7 +144,7 @@ Public Class FormSound
         'size in bytes
         m_sound.GetFileSize(long_size)
         'in kilobytes
-        lblSize.Text = CStr(CInt(long_size / 1024 + 0.5)) & " " & ResMan.GetString("RES_SOUND_KBSTRING")
+        lblSize.Text = CStr(Int(long_size / 1024 + 0.5)) & " " & ResMan.GetString("RES_SOUND_KBSTRING")
 
     End Sub
 
@@ -194,7 +194,7 @@ Public Class FormSound
         Exit Sub
 
 ErrorHandler:
-        ret = MsgBox(ResMan.GetString("RES_SOUND_BAD_NB_LOOPS"), MsgBoxStyle.Exclamation, ResMan.GetString("RES_ERROR"))
+        ret = MsgBox(ResMan.GetString("RES_SOUND_BAD_NB_LOOPS"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, ResMan.GetString("RES_ERROR"))
         If ret = MsgBoxResult.Cancel Then
             txtNLoop.Undo()
         Else

@@ -1486,6 +1486,8 @@ Public Class FormApp
     ''' </summary>
     Private Sub FormApp_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragOver
         Dim filenames() As String = e.Data.GetData(DataFormats.FileDrop)
+        ' Text or other data that holds no file names offers no drop.
+        If filenames Is Nothing Then Exit Sub
         Dim i
         Dim dotPos As Integer
         Dim ext As String

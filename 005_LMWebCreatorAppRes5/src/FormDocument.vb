@@ -609,6 +609,7 @@ Partial Public Class FormDocument
         ' The dialog's references to kernel and project are dropped once it is closed.
         dlgprojet.m_kernel = Nothing
         dlgprojet.project = Nothing
+        dlgprojet.Dispose()
 
     End Sub
     ' Modify page information

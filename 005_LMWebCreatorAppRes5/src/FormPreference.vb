@@ -65,6 +65,11 @@ Public Class FormPreference
     End Sub
 
     Private Sub ButOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButOk.Click
+        ' A grid size that is not a number is not written, and the dialog stays open.
+        If Not IsNumeric(TextGridW.Text) Or Not IsNumeric(TextGridH.Text) Then
+            Me.DialogResult = DialogResult.None
+            Exit Sub
+        End If
 
         m_prefs.HistoryActive = CheckRecentlyUsedFile.Checked
         m_prefs.HistoryElement = NumericUpDownUsedFile.Text
@@ -131,6 +136,12 @@ Public Class FormPreference
         HelpDlg()
     End Sub
 
+    ' Where the OK result closes the dialog as soon as it is set, a grid size that is not a
+    ' number cancels the close.
+    Private Sub FormPreference_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        e.Cancel = Me.DialogResult = DialogResult.OK And Not (IsNumeric(TextGridW.Text) And IsNumeric(TextGridH.Text))
+    End Sub
+
     Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
         If keyData = Keys.Escape Then
             Me.DialogResult = DialogResult.Cancel
@@ -142,7 +153,7 @@ Public Class FormPreference
             ' Enter writes the preferences by calling the OK handler directly, even when focus is
             ' in a text box. Escape closes without writing, so m_prefs keeps its old values.
             ButOk_Click(Nothing, Nothing)
-            Me.Close()
+            If Me.DialogResult = DialogResult.OK Then Me.Close()
             Return True
         End If
         Return MyBase.ProcessDialogKey(keyData)

@@ -36,8 +36,6 @@ Public Class FormProject
 		' CInt(True) is -1 in VB, so a looping sound is stored as -1; CBool reads any nonzero
 		' value back as True.
 		project.LoopSound = CInt(chkLoop.Checked)
-		' CInt throws on non-numeric text such as "", and the project fields above are already
-		' assigned by then.
 		player.w = CInt(TextW.Text)
 		player.h = CInt(TextH.Text)
 		metatag.Description = TextDescription.Text
@@ -79,6 +77,11 @@ Public Class FormProject
 		TextSoundName.Text = ""
 	End Sub
 	Private Sub ButOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButOk.Click
+		' A width or height that is not a number is not stored, and the dialog stays open.
+		If Not IsNumeric(TextW.Text) Or Not IsNumeric(TextH.Text) Then
+			Me.DialogResult = DialogResult.None
+			Exit Sub
+		End If
 		' Warn only when a start page was set before and it now differs; setting one for the first
 		' time gives no warning.
 		If m_firstPage <> "" And m_firstPage <> TextFirstPage.Text Then
@@ -104,6 +107,11 @@ Public Class FormProject
 	Private Sub FormProject_HelpRequested(ByVal sender As Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
 		HelpDlg()
 	End Sub
+	' Where the OK result closes the dialog as soon as it is set, a size that is not a number
+	' cancels the close.
+	Private Sub FormProject_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+		e.Cancel = Me.DialogResult = DialogResult.OK And Not (IsNumeric(TextW.Text) And IsNumeric(TextH.Text))
+	End Sub
 	Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
 		Select Case keyData
 			Case Keys.Escape
@@ -115,7 +123,7 @@ Public Class FormProject
 				Me.DialogResult = DialogResult.OK
 				' Enter saves through the OK handler, which must not use sender or e.
 				ButOk_Click(Nothing, Nothing)
-				Me.Close()
+				If Me.DialogResult = DialogResult.OK Then Me.Close()
 				Return True
 			Case Else
 				Return MyBase.ProcessDialogKey(keyData)

@@ -98,7 +98,14 @@ Public Class FormToolObjects
 
         ' Recurse into subdirectories of this directory.
         Dim subdirectory As String
-        For Each subdirectory In Directory.GetDirectories(targetDirectory)
+        Dim subdirectories() As String
+        Try
+            subdirectories = Directory.GetDirectories(targetDirectory)
+        Catch
+            ' A directory that cannot be listed has no subdirectories to walk.
+            Return
+        End Try
+        For Each subdirectory In subdirectories
             ProcessDirectory(subdirectory, ListBoxPages)
         Next subdirectory
     End Sub
@@ -493,6 +500,7 @@ Public Class FormToolObjects
             e.Graphics.FillRectangle( _
                 SelectedBrush, e.Bounds.X, e.Bounds.Y, _
                 e.Bounds.Width, e.Bounds.Height)
+            SelectedBrush.Dispose()
             ' Match up the colors used for selected items
             ' (valid for default scheme only.)
             ColorItem = SystemColors.HighlightText
@@ -526,7 +534,7 @@ Public Class FormToolObjects
             ' The image is drawn into a square as tall as the row minus 2 pixels, inset by 1
             ' pixel.
             e.Graphics.DrawImage(mimage, New Rectangle(centerx, centery, SizeY, SizeY), 0, 0, mimage.Width, mimage.Height, GraphicsUnit.Pixel)
-            mimage = Nothing
+            mimage.Dispose()
         End If
         font = New System.Drawing.Font("Arial", 8)
 
@@ -550,6 +558,8 @@ Public Class FormToolObjects
         e.Graphics.DrawString( _
             strtext, Me.Font, SelectedBrush, _
             New PointF(centerx, centery))
+        SelectedBrush.Dispose()
+        font.Dispose()
 
         ' See if the item has the focus. If it does, draw the focus cues.
         ' The focus cues allow the user to tell which item has the focus

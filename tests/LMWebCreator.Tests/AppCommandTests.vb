@@ -99,7 +99,7 @@ Public Class AppCommandTests
         IO.File.Copy(Page(app), page2)
         Dim wav As String = Path.Combine(Path.GetDirectoryName(file), "bell.wav")
         IO.File.WriteAllBytes(wav, New Byte(63) {})
-        OnModal(Sub(f)
+        Dim edit As Action(Of Form) = Sub(f)
                     Ctl(f, "TextW").Text = "320"
                     Ctl(f, "TextFirstPage").Text = page2
                     Ctl(f, "TextDescription").Text = "A site"
@@ -110,6 +110,15 @@ Public Class AppCommandTests
                     Ctl(f, "ButLibSoundFile").PerformClick()
                     Answer("OK")
                     Ctl(f, "ButOk").PerformClick()
+                End Sub
+        ' OK on a cleared width keeps the dialog open for the edits.
+        OnModal(Sub(f)
+                    Ctl(f, "TextW").Text = ""
+                    Try
+                        Ctl(f, "ButOk").PerformClick()
+                    Catch
+                    End Try
+                    OnModal(edit)
                 End Sub)
         Click(app, "ProjectPropertiesItem")
         Assert.Equal(wav, fromFile)
@@ -129,7 +138,7 @@ Public Class AppCommandTests
         Dim app As FormApp = StartApp()
         NewProject(app)
         Dim shown As String = Nothing
-        OnModal(Sub(f)
+        Dim edit As Action(Of Form) = Sub(f)
                     shown = Ctl(f, "TextGridW").Text
                     Ctl(f, "CheckGridVisible").Checked = True
                     Ctl(f, "TextGridW").Text = "1"
@@ -139,6 +148,16 @@ Public Class AppCommandTests
                     Ctl(f, "CheckAutomticSave").Checked = True
                     Ctl(f, "NumericUpDownCompression").Text = "70"
                     Ctl(f, "ButOk").PerformClick()
+                End Sub
+        ' OK on a cleared grid size keeps the dialog open for the edits.
+        OnModal(Sub(f)
+                    Ctl(f, "TextGridH").Text = ""
+                    Try
+                        Ctl(f, "ButOk").PerformClick()
+                    Catch
+                    End Try
+                    Ctl(f, "TextGridH").Text = "10"
+                    OnModal(edit)
                 End Sub)
         Click(app, "PreferencesItem")
         Assert.Equal("10", shown)

@@ -170,6 +170,10 @@ Public Class AppStartTests
         app.OpenDocuments(New String() {"""" & file & """"})
         Assert.Equal(file, Doc(app).m_project.filename)
         Run(app, "CloseItem_Click", Nothing, Nothing)
+        ' Dragged text offers no drop.
+        Dim text As New DragEventArgs(New DataObject(DataFormats.Text, file), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+        Run(app, "FormApp_DragOver", app, text)
+        Assert.Equal(DragDropEffects.None, text.Effect)
         Dim data As New DataObject(DataFormats.FileDrop, New String() {Path.ChangeExtension(file, ".txt"), file})
         Dim e As New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
         Run(app, "FormApp_DragOver", app, e)
