@@ -678,11 +678,10 @@ namespace BradaFen.Windows.Forms
 					if(behavior != null)
 						OnBehaviorChanged();
 				}
-				// When the skin matches, it is the behavior override that gets reset here, not the
-				// skin.
+				// The same for an explicit skin that equals the bar's own.
 				if (this.Bar.Skin == skin)
 				{
-					Behavior = null;
+					SkinRoot = null;
 				}
 				else
 				{
@@ -732,7 +731,7 @@ namespace BradaFen.Windows.Forms
 			}
 			set
 			{
-				if(value == this.Skin) 
+				if(value == SkinRoot) 
 					return;
 				if (Bar != null && Bar.Skin == value)
 					skin = null;
@@ -834,7 +833,7 @@ namespace BradaFen.Windows.Forms
 							sz += this.Skin.NonItemsSize(this);
 							sz.Width = Math.Max(sz.Width, MinimumBounds.Width);
 							if (widthChanged) sz.Width = Size.Width;
-							if (heightChanged) sz.Width = Size.Width;
+							if (heightChanged) sz.Height = Size.Height;
 							if (Size == sz)
 								break;
 							Size = sz;
@@ -864,7 +863,7 @@ namespace BradaFen.Windows.Forms
 						do
 						{
 							Size sz = new Size(MinimumBounds.Width - this.Skin.NonItemsSize(this).Width, 0);
-							RowWidth = MinimumBounds.Width - MinimumBounds.Height - this.Skin.NonItemsSize(this).Width;
+							RowWidth = MinimumBounds.Width - this.Skin.NonItemsSize(this).Width;
 							foreach(Control ctrl in this.Controls)
 							{
 								if (widthChanged && ctrl.Width > this.Size.Width)
@@ -876,7 +875,7 @@ namespace BradaFen.Windows.Forms
 							sz += this.Skin.NonItemsSize(this);
 							sz.Height = Math.Max(sz.Height, MinimumBounds.Height);
 							if (widthChanged) sz.Width = Size.Width;
-							if (heightChanged) sz.Width = Size.Width;
+							if (heightChanged) sz.Height = Size.Height;
 							if (Size == sz)
 								break;
 							Size = sz;
@@ -966,7 +965,7 @@ namespace BradaFen.Windows.Forms
 										// The first control on a row never wraps, even when it is
 										// wider than the row, so the loop cannot spin forever on
 										// an oversize item.
-										if (p.X != r.Left || rowCount > 1)
+										if (p.X != r.Left)
 										{
 											if (p.X + ctrl.Width > r.Right)
 											{
@@ -1030,7 +1029,7 @@ namespace BradaFen.Windows.Forms
 											break;
 										}
 										ctrl.Width = RowWidth;
-										if (p.Y != r.Top || rowCount > 1)
+										if (p.Y != r.Top)
 										{
 											if (p.Y + ctrl.Height > r.Bottom)
 											{

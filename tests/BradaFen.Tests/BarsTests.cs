@@ -598,6 +598,33 @@ namespace BradaFen.Tests
 		}
 
 		[Fact]
+		public void BarsHeldLowByTheirHostSettleTheirSize()
+		{
+			OnUi(w =>
+			{
+				var bars = new[] { DockStyle.Top, DockStyle.Left }.Select(d => w.Bar(new ToolBar { DockStyle = d }, d.ToString(), Point.Empty,
+					w.Item(new BarItem(), "Cut" + d, new ArrayList()))).ToArray();
+				foreach (var bar in bars)
+					bar.Visible = true;
+				w.Show();
+				foreach (var bar in bars)
+				{
+					var c = (BarControl)bar.BarControl;
+					var host = new Panel { Height = 10 };
+					w.Form.Controls.Add(host);
+					host.Controls.Add(c);
+					c.Dock = DockStyle.Left;
+					// An endless sizing loop would hold the one UI thread for good: the host lets go.
+					int resizes = 0;
+					c.SizeChanged += (s, e) => { if (++resizes == 100) c.Dock = DockStyle.None; };
+					c.RefreshBar();
+					Assert.InRange(resizes, 1, 10);
+					Assert.Equal(10, c.Height);
+				}
+			});
+		}
+
+		[Fact]
 		public void ASnapshotRestoresItemsAndPlaces()
 		{
 			OnUi(w =>
