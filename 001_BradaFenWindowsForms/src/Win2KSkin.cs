@@ -213,6 +213,7 @@ namespace BradaFen.Windows.Forms
 
             internal static void Reset()
             {
+                floatingBarContainerBorder.Dispose();
                 floatingBarContainerBorder = new Pen(Colors.FloatingBarContainerBorder);
             }
 
@@ -251,7 +252,7 @@ namespace BradaFen.Windows.Forms
             internal static void Reset()
             {
                 checkedItem.Dispose();
-                checkedItem = new HatchBrush(HatchStyle.SmallCheckerBoard, SystemColors.Control, SystemColors.ControlLightLight);
+                checkedItem = new HatchBrush(HatchStyle.Percent50, SystemColors.Control, SystemColors.ControlLightLight);
 
                 popupCheckItemHighlightedBackground.Dispose();
                 popupCheckItemHighlightedBackground = new SolidBrush(Color.FromArgb(133, 146, 181));
@@ -275,10 +276,10 @@ namespace BradaFen.Windows.Forms
                 popupBarControlBack = new SolidBrush(Colors.PopupBarControlBack);
 
                 barDragControlFillHorisontal.Dispose();
-                barDragControlFillHorisontal = new HatchBrush(HatchStyle.NarrowHorizontal, WinXPSkin.Colors.BarControlFront, WinXPSkin.Colors.BarControlBack);
+                barDragControlFillHorisontal = new HatchBrush(HatchStyle.NarrowHorizontal, Colors.BarControlFront, Colors.BarControlBack);
 
                 barDragControlFillVertical.Dispose();
-                barDragControlFillVertical = new HatchBrush(HatchStyle.NarrowVertical, WinXPSkin.Colors.BarControlFront, WinXPSkin.Colors.BarControlBack);
+                barDragControlFillVertical = new HatchBrush(HatchStyle.NarrowVertical, Colors.BarControlFront, Colors.BarControlBack);
 
                 disabledPopupMenuText.Dispose();
                 disabledPopupMenuText = new SolidBrush(Colors.Separator);

@@ -459,6 +459,40 @@ namespace BradaFen.Tests
 		}
 
 		[Fact]
+		public void TheWin2KSkinKeepsItsOwnColoursAfterASystemColourChange()
+		{
+			OnUi(w =>
+			{
+				Win2KSkin.Reset();
+				var grip = (System.Drawing.Drawing2D.HatchBrush)Win2KSkin.Brushes.BarDragControlHorisontal;
+				Assert.Equal(Win2KSkin.Colors.BarControlFront, grip.ForegroundColor);
+				Assert.Equal(Win2KSkin.Colors.BarControlBack, grip.BackgroundColor);
+			});
+		}
+
+		[Fact]
+		public void ACombinedButtonClicksItsDefaultItemOnlyWhenReleasedOnIt()
+		{
+			OnUi(w =>
+			{
+				var clicked = new ArrayList();
+				var cut = w.Item(new BarItem(), "Cut", clicked);
+				var paste = w.Bar(new Bar { UIVisible = false, Combined = true }, "Paste", Point.Empty, w.Item(new BarItem(), "Text", clicked));
+				var tools = w.Bar(new ToolBar(), "Tools", Point.Empty, paste, cut);
+				tools.Visible = true;
+				w.Show();
+				w.Bars.Skin = w.Bars.Skins[1];
+				// Pressed on the main part, then released on the next button of the bar.
+				Mouse(ControlOf(tools, paste), 0x201, new Point(3, 5));
+				Mouse(ControlOf(tools, cut), 0x202, new Point(3, 5));
+				Assert.Empty(clicked);
+				Mouse(ControlOf(tools, paste), 0x201, new Point(3, 5));
+				Mouse(ControlOf(tools, paste), 0x202, new Point(3, 5));
+				Assert.Equal(new[] { "Text" }, clicked.ToArray());
+			});
+		}
+
+		[Fact]
 		public void CustomizingShowsBarsAndDropsCommandsOnThem()
 		{
 			OnUi(w =>

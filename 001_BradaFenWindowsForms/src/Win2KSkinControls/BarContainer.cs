@@ -41,7 +41,6 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 		}
 
 		protected override void OnParentChanged(EventArgs e) {
-			base.OnParentChanged(e);
 			if (prevParent != null) {
 				prevParent.SizeChanged -= ParentSizeChangedHandler;
 			}
@@ -153,10 +152,14 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 
 		private CloseButton closeButton = null;
 		private CustomizeButton customizeButton = null;
+		private Control watchedParent = null;
 
 		protected override void OnParentChanged(EventArgs e) {
 			base.OnParentChanged(e);
 
+			if (watchedParent != null)
+				watchedParent.ControlAdded -= new ControlEventHandler(OnParentControlAdded);
+			watchedParent = Parent;
 			if (Parent != null) {
 				// The buttons are made only when the bar control itself joins the container.
 				Parent.ControlAdded += new ControlEventHandler(OnParentControlAdded);
@@ -165,7 +168,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 
 		void OnParentControlAdded(object sender, ControlEventArgs e) {
 			// Repeated invocation preventer
-			if (customizeButton != null)
+			if (customizeButton != null || closeButton != null)
 				return;
 
 			BarControl barControl = e.Control as BarControl;
@@ -289,6 +292,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 						colorMap.NewColor = Color.Black;
 						attributes.SetRemapTable(new ColorMap[1] { colorMap });
 						graphics.DrawImage(Win2KSkin.Images.CloseFloatingBar, rc, 0, 0, rc.Width, rc.Height, GraphicsUnit.Pixel, attributes);
+						attributes.Dispose();
 					} else
 						graphics.DrawImage(Win2KSkin.Images.CloseFloatingBar, rc);
 				}
@@ -391,6 +395,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 						colorMap.NewColor = Color.Black;
 						attributes.SetRemapTable(new ColorMap[1] { colorMap });
 						graphics.DrawImage(Win2KSkin.Images.CustomizeFloatingBar, rc, 0, 0, rc.Width, rc.Height, GraphicsUnit.Pixel, attributes);
+						attributes.Dispose();
 					} else
 						graphics.DrawImage(Win2KSkin.Images.CustomizeFloatingBar, rc);
 				}

@@ -44,11 +44,11 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 
 			pt.X += parent.Width;
 
-			// Flips to the left only when the parent's right edge is past mid-screen; the overflow
-			// test also counts the parent's width again.
+			// Flips to the left only when the parent's right edge is past mid-screen and the flyout
+			// overflows the right side.
 			bool bNeedCorrect = SystemInformation.PrimaryMonitorSize.Width / 2 < pt.X;
 
-			if (pt.X + parent.Width + Width >= SystemInformation.PrimaryMonitorSize.Width) {
+			if (pt.X + Width >= SystemInformation.PrimaryMonitorSize.Width) {
 				if (bNeedCorrect) pt.X -= Width + parent.Width;
 			}
 

@@ -71,14 +71,14 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
     }
 
     /// <summary>
-    /// Disabled items swallow the press and hand focus to UIParent, so clicking one neither fires
-    /// nor closes anything through the base handler.
+    /// Disabled items swallow the press and hand focus to the owning popup (its UIParent when set),
+    /// so clicking one neither fires nor closes anything through the base handler.
     /// </summary>
     public override void OnMouseDown(Point p)
     {
       if(BarItem.Disabled)
       {
-        BarManager.InputFocus = BarControl.UIParent;
+        BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
         return;
       }
       base.OnMouseDown(p);
@@ -88,7 +88,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
     {
       if(BarItem.Disabled)
       {
-        BarManager.InputFocus = BarControl.UIParent;
+        BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
         return;
       }
       base.OnMouseUp(p);
@@ -180,9 +180,9 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
               imageSize.Height = Math.Max(imageSize.Height, 21);
             }
 
-            // No image and no padding leave a width of 4 at most; the fallback keeps a minimum
-            // gutter of 9+4 = 13.
-            if(imageSize.IsEmpty)
+            // No image size leaves only the padding; the fallback keeps a minimum gutter of
+            // 9+4 = 13.
+            if(imageSize == new Size(3, 5))
             {
 
               imageSize = new Size(9, 21);
@@ -216,6 +216,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
             SizeF sz = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextHorizontal);
             s = new Size(s.Width + 2 + (int)Math.Ceiling(sz.Width), Math.Max(s.Height, (int)Math.Ceiling(sz.Height) + 4));
             sz = g.MeasureString(ShortcutText, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextHorizontal);
+            g.Dispose();
             s = new Size(s.Width + 2 + (int)Math.Ceiling(sz.Width), Math.Max(s.Height, (int)Math.Ceiling(sz.Height) + 4));
             middlePartWidth = s.Width;
           }
@@ -262,7 +263,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
             s.Height = Math.Max(s.Height, 21);
           }
 
-          if(s.IsEmpty)
+          if(s == new Size(3, 5))
           {
 
             s = new Size(18, 21);
@@ -274,6 +275,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
           SizeF sz = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextHorizontal);
           s = new Size(s.Width + 2 + (int)Math.Ceiling(sz.Width), Math.Max(s.Height, (int)Math.Ceiling(sz.Height) + 4));
           sz = g.MeasureString(ShortcutText, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextHorizontal);
+          g.Dispose();
           s = new Size(s.Width + 2 + (int)Math.Ceiling(sz.Width), Math.Max(s.Height, (int)Math.Ceiling(sz.Height) + 4));
           s.Width += 18;
           return s;
@@ -491,6 +493,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
               map.NewColor = Color.White;
               imageAttributes.SetRemapTable(new ColorMap[] { map });
               graphics.DrawImage(arrow, shortcutTextRectangle, 0, 0, shortcutTextRectangle.Width, shortcutTextRectangle.Height, GraphicsUnit.Pixel, imageAttributes);
+              imageAttributes.Dispose();
             }
             else
               graphics.DrawImage(arrow, shortcutTextRectangle);

@@ -538,12 +538,14 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls {
 					Graphics g = CreateGraphics();
 					if (BarItemsLayout == BarItemsLayout.Horizontal) {
 						SizeF ms = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.MenuTextHorizontal);
+						g.Dispose();
 						// Adds 10 pixels along the text (6 for the leading offset used in
 						// DrawContent and the rest as trailing room) and 4 across it. Text
 						// measuring 31.2 x 13.1 gives 32 + 10 by 14 + 4 = 42 x 18.
 						return new Size((int)Math.Ceiling(ms.Width) + 10, (int)Math.Ceiling(ms.Height) + 4);
 					} else {
 						SizeF ms = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.MenuTextVertical);
+						g.Dispose();
 						return new Size((int)Math.Ceiling(ms.Width) + 4, (int)Math.Ceiling(ms.Height) + 10);
 					}
 				}

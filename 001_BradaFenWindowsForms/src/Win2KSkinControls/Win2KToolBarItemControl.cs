@@ -61,6 +61,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 							// Text is measured only when there is no image or AlwaysShowText is
 							// set with non-empty text; an image alone needs no text width.
 							SizeF ssz = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextHorizontal);
+							g.Dispose();
 							//this is a special case, since we have to remove the initial space, add 2 pixels between the image and string
 							//and ensure there are 4 pixels at bottom
 							if(s != Size.Empty) //there is an image
@@ -84,6 +85,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 							// In vertical layout the text sits below the image, so heights add and
 							// the width is the larger of the two.
 							SizeF ssz = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextVertical);
+							g.Dispose();
 							//this is a special case, since we have to remove the initial space, add 2 pixels between the image and string
 							//and ensure there are 4 extra pixels in width
 							if(s != Size.Empty) //there is an image

@@ -24,9 +24,9 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
         {
           OnMouseMove(p);
         }
-        // The default item fires only when the release ends a press that did not start a popup and
-        // it is enabled.
-        if(!ipl && BarItem != null)
+        // The default item fires only when the release, on the button, ends a press that did not
+        // start a popup and it is enabled.
+        if(!ipl && BarItem != null && ClientRectangle.Contains(p))
         {
           IBarItem di = ((IBar)BarItem).DefaultItem;
           if(di != null && !di.Disabled)
@@ -127,6 +127,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
                 {
                   Graphics g = CreateGraphics();
                   SizeF sz = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextHorizontal);
+                  g.Dispose();
                   // With no image and no padding, the text size alone plus 4x4 padding is used
                   // instead of stacking onto an empty size.
                   if(s != Size.Empty)
@@ -151,6 +152,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
                 {
                   Graphics g = CreateGraphics();
                   SizeF sz = g.MeasureString(Text, Font, int.MaxValue, Win2KSkin.StringFormats.ToolbarTextVertical);
+                  g.Dispose();
                   if(s != Size.Empty)
                   {
                     s = new Size(Math.Max(s.Width, (int)Math.Ceiling(sz.Width) + 4), s.Height + 2 + (int)Math.Ceiling(sz.Height));
