@@ -341,14 +341,18 @@ namespace BradaFen.Windows.Forms
 			/// </summary>
 			internal static void Reset()
 			{
+				barItemFocusCoverBorder.Dispose();
 				barItemFocusCoverBorder = 
 					new Pen(Colors.BarItemFocusCoverBorder);
+				barItemDisabledFocusCoverBorder.Dispose();
 				barItemDisabledFocusCoverBorder =
 					new Pen(Colors.BarItemImageShadow);
 
+				floatingBarContainerBorder.Dispose();
 				floatingBarContainerBorder =
 					new Pen(Colors.FloatingBarContainerBorder);
 
+				separator.Dispose();
 				separator = 
 					new Pen(Colors.Separator);
 			}

@@ -276,10 +276,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
         }
 
         protected override void OnParentChanged(EventArgs e) {
-            // OnParentChanged of the base runs twice here, once before and once after the old
-            // parent is unhooked, so anything the base does on a parent change happens twice per
-            // re-parenting.
-            base.OnParentChanged (e);
+            // Unhook from the previous parent before the base call, as the container base does.
             if (prevParent != null) {
                 prevParent.SizeChanged -= ParentSizeChangedHandler;
             }
@@ -306,6 +303,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
         private Label caption;
         private CloseButton closeButton = null;
         private CustomizeButton customizeButton = null;
+        private Control hookedParent = null;
 
         public WinXPFloatingBarContainerHeader(IBarContainer container) {
             this.container = container;
@@ -342,14 +340,16 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
 
         protected override void OnParentChanged(EventArgs e) {
             base.OnParentChanged (e);
-            // A handler is added on every parent change and is never removed from the old parent.
+            // The handler moves from the old parent to the new one.
+            if (hookedParent != null) hookedParent.ControlAdded -= new ControlEventHandler(OnParentControlAdded);
+            hookedParent = Parent;
             if (Parent != null) Parent.ControlAdded += new ControlEventHandler(OnParentControlAdded);
         }
 
         private void OnParentControlAdded(object sender, ControlEventArgs e) {
             // Buttons are made only for the first bar control that is added; later ones are
             // ignored.
-            if (customizeButton != null) return;
+            if (customizeButton != null || closeButton != null) return;
             BarControl barCtrl = e.Control as BarControl;
             if (barCtrl == null) return;
             // A mandatory bar gets no close button, and the customize button then takes the
@@ -378,9 +378,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
 
         public Size MinimumSize {
             get {
-                // The Graphics object from CreateGraphics is not disposed here.
                 Graphics graph = caption.CreateGraphics();
                 SizeF baseCaptionSize = graph.MeasureString(caption.Text, caption.Font);
+                graph.Dispose();
                 Size ret = new Size(
                     (int)Math.Ceiling(baseCaptionSize.Width),
                     (int)Math.Ceiling(baseCaptionSize.Height)
@@ -471,6 +471,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
                         map.NewColor = Color.Black;
                         attrs.SetRemapTable(new ColorMap[] {map});
                         graphics.DrawImage(WinXPSkin.Images.CloseFloatingBar, imgBounds, 0, 0, imgBounds.Width, imgBounds.Height, GraphicsUnit.Pixel, attrs);
+                        attrs.Dispose();
                     } else {
                         graphics.DrawImage(WinXPSkin.Images.CloseFloatingBar, imgBounds);
                     }
@@ -581,6 +582,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
                         map.NewColor = Color.Black;
                         attrs.SetRemapTable(new ColorMap[] {map});
                         graphics.DrawImage(WinXPSkin.Images.CustomizeFloatingBar, imgBounds, 0, 0, imgBounds.Width, imgBounds.Height, GraphicsUnit.Pixel, attrs);
+                        attrs.Dispose();
                     } else {
                         graphics.DrawImage(WinXPSkin.Images.CustomizeFloatingBar, imgBounds);
                     }
@@ -899,11 +901,14 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
             public WinXPBarCustomizeControlCore(BarItemControl impl) : base(impl) {}
 
             EventHandler ItemsRelayoutedHandler;
+            BarControl relayoutedSource = null;
 
             public override void OnParentChanged() {
-                // A new handler is attached on every parent change, while Cleanup removes only the
-                // last one.
-                if (Impl.BarControl != null) Impl.BarControl.ItemsRelayouted += ItemsRelayoutedHandler = new EventHandler(OnItemsRelayouted);
+                // The handler is detached from the bar control it was attached to before it is
+                // attached to the new one.
+                Cleanup();
+                relayoutedSource = Impl.BarControl;
+                if (relayoutedSource != null) relayoutedSource.ItemsRelayouted += ItemsRelayoutedHandler = new EventHandler(OnItemsRelayouted);
             }
 
             private void OnItemsRelayouted(object sender, EventArgs e) {
@@ -915,7 +920,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls {
             }
 
             public override void Cleanup() {
-                if (Impl.BarControl != null) Impl.BarControl.ItemsRelayouted -= ItemsRelayoutedHandler;
+                if (relayoutedSource != null) relayoutedSource.ItemsRelayouted -= ItemsRelayoutedHandler;
             }
 
             public override Size MinimumSize {

@@ -168,6 +168,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 					// the glyph.
 					ia.SetRemapTable(new ColorMap[]{cm});
 					graphics.DrawImage(Impl.Image, r, 0,0, r.Width, r.Height, GraphicsUnit.Pixel, ia);
+					ia.Dispose();
 				}
 				else
 					graphics.DrawImage(Impl.Image, r);

@@ -57,11 +57,13 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 					if(BarItemsLayout == BarItemsLayout.Horisontal)
 					{
 						SizeF size = g.MeasureString (Text, Font, int.MaxValue, WinXPSkin.StringFormats.MenuTextHorizontal);
+						g.Dispose();
 						return new Size((int)Math.Ceiling(size.Width) + 10, (int)Math.Ceiling(size.Height) + 4);
 					}
 					else
 					{
 						SizeF size = g.MeasureString (Text, Font, int.MaxValue, WinXPSkin.StringFormats.MenuTextVertical);
+						g.Dispose();
 						return new Size((int)Math.Ceiling(size.Width) + 4, (int)Math.Ceiling(size.Height) + 10);
 					}
 				}

@@ -72,7 +72,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus = BarControl.UIParent;
+				BarManager.InputFocus =
+					BarControl.UIParent != null ? BarControl.UIParent : 
+					BarControl;
 			}
 			else
 				base.OnMouseDown (p);
@@ -82,7 +84,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus = BarControl.UIParent;
+				BarManager.InputFocus =
+					BarControl.UIParent != null ? BarControl.UIParent : 
+					BarControl;
 			}
 			else
 				base.OnMouseUp (p);
@@ -156,8 +160,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 
 							imageSize.Height = Math.Max(imageSize.Height, 20);
 						}
-						// With no images and no check item this sets 20 wide, plus 4, giving 24.
-						if(imageSize.IsEmpty)
+						// With no images and no check item only the 4 by 6 margin is there; this
+						// sets 20 wide, plus 4, giving 24.
+						if(imageSize == new Size(4, 6))
 							imageSize = new Size(20, 22);
 						imageSize.Width += 4;
 						leftPartWidth = imageSize.Width;
@@ -192,6 +197,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 							WinXPSkin.StringFormats.ToolbarTextHorizontal);
 						size = new Size(size.Width + 2 + (int)Math.Ceiling(s.Width), 
 							Math.Max(size.Height, (int)Math.Ceiling(s.Height) + 4));
+						g.Dispose();
 						middlePartWidth = size.Width;
 
 					}
@@ -225,7 +231,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 					}
 					// These height steps affect only the height, because the width is replaced by
 					// LeftPartWidth in the next step.
-					if(imageSize.IsEmpty)
+					if(imageSize == new Size(4, 6))
 						imageSize = new Size(22, 22);
 
 					imageSize.Width = LeftPartWidth;
@@ -241,6 +247,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 						WinXPSkin.StringFormats.ToolbarTextHorizontal);
 					imageSize = new Size(imageSize.Width + 2 + (int)Math.Ceiling(s.Width), 
 						Math.Max(imageSize.Height, (int)Math.Ceiling(s.Height) + 4));
+					g.Dispose();
 
 					// 18 extra pixels to the right of the shortcut text.
 					imageSize.Width += 18;

@@ -89,6 +89,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 						{
 							Graphics graphics = CreateGraphics();
 							SizeF textSize = graphics.MeasureString(Text, Font, int.MaxValue, WinXPSkin.StringFormats.ToolbarTextHorizontal);
+							graphics.Dispose();
 							// Text sits to the right of the image with a 2-pixel gap. The height
 							// is the larger of the image height and the text height plus 4.
 							if(s != Size.Empty)
@@ -108,6 +109,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 						{
 							Graphics graphics = CreateGraphics();
 							SizeF textSize = graphics.MeasureString(Text, Font, int.MaxValue, WinXPSkin.StringFormats.ToolbarTextVertical);
+							graphics.Dispose();
 							if(s != Size.Empty)
 								s = new Size(Math.Max(s.Width, (int)Math.Ceiling(textSize.Width) + 4), s.Height + 2 + (int)Math.Ceiling(textSize.Height));
 							else

@@ -134,6 +134,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 						{
 							Graphics graphics = CreateGraphics();
 							SizeF textSize = graphics.MeasureString(Text, Font, int.MaxValue, WinXPSkin.StringFormats.ToolbarTextHorizontal);
+							graphics.Dispose();
 							if(s != Size.Empty)
 								s = new Size(s.Width + 2 + (int)Math.Ceiling(textSize.Width), Math.Max(s.Height, (int)Math.Ceiling(textSize.Height) + 4));
 							else
@@ -148,6 +149,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 						{
 							Graphics graphics = CreateGraphics();
 							SizeF textSize = graphics.MeasureString(Text, Font, int.MaxValue, WinXPSkin.StringFormats.ToolbarTextVertical);
+							graphics.Dispose();
 							if(s != Size.Empty)
 								s = new Size(Math.Max(s.Width, (int)Math.Ceiling(textSize.Width) + 4), s.Height + 2 + (int)Math.Ceiling(textSize.Height));
 							else
