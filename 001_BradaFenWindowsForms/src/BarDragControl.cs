@@ -396,7 +396,7 @@ namespace BradaFen.Windows.Forms
                     }
                     break;
                   case DockStyle.Left:
-                    dockingArea.Offset(c.Location.X + c.Width, 0);
+                    dockingArea.Offset(c.Width, 0);
                     if (edges[3] == null)
                     {
                       edges[3] = c;
@@ -602,6 +602,10 @@ namespace BradaFen.Windows.Forms
       if (dragger != null)
       {
         dragger.ContinueDrag(beginDragPoint);
+      }
+      else
+      {
+        EndDrag();
       }
     }
 

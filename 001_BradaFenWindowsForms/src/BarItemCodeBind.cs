@@ -94,7 +94,7 @@ namespace BradaFen.Windows.Forms
 							// alive while a toolbar or menu takes focus away from the owner.
 							if(BarManager.InputFocus != null && 
 								(CoolBarsCore.DefaultManager.PrevFocusOwner == ((Control)BindingOwner).Handle || 
-								WINAPI.IsChild(CoolBarsCore.DefaultManager.PrevFocusOwner, ((Control)BindingOwner).Handle)))
+								WINAPI.IsChild(((Control)BindingOwner).Handle, CoolBarsCore.DefaultManager.PrevFocusOwner)))
 								UpdateClickHandler(true);
 							else
 								UpdateClickHandler(false);

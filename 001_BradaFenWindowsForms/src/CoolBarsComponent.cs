@@ -271,7 +271,7 @@ namespace BradaFen.Windows.Forms
 			onBarManagerSkinChangedHandler = new EventHandler(OnBarManagerSkinChanged);
 			// BarManager was already set by the base constructor, so the handler is attached to
 			// that manager. Reassigning BarManager later does not move the subscription.
-			AttachBarManagerEvents(BarManager);
+			AttachBarManagerEvents(skinEventsManager = BarManager);
 		}
 
 		protected override void Dispose(bool disposing)
@@ -279,9 +279,9 @@ namespace BradaFen.Windows.Forms
 			if(disposing)
 			{
 				Category = null;
-				// Detach must happen before base.Dispose, which sets BarManager to null and would
-				// leave the handler subscribed.
-				DetachBarManagerEvents(BarManager);
+				// Detached from the manager the constructor attached to, even if BarManager was
+				// reassigned since.
+				DetachBarManagerEvents(skinEventsManager);
 			}
 			base.Dispose(disposing);
 		}
@@ -355,6 +355,7 @@ namespace BradaFen.Windows.Forms
 		}
 
 		private EventHandler onBarManagerSkinChangedHandler;
+		private IBarManager skinEventsManager;
 		protected virtual void OnBarManagerSkinChanged(object sender, EventArgs e)
 		{
 			// Only an item without its own skin inherits the manager's skin, so only then does a
@@ -489,9 +490,11 @@ namespace BradaFen.Windows.Forms
 			Bitmap bitmap = new Bitmap(bounds.Width, bounds.Height);
 			Graphics igraph = Graphics.FromImage(bitmap);
 			igraph.DrawImage(image, 0, 0, bounds.Width, bounds.Height);
+			igraph.Dispose();
 			// The image is first scaled into a bitmap of the bounds' size, then drawn disabled at
-			// the bounds' position. The background argument is not used.
-			ControlPaint.DrawImageDisabled(g, bitmap, bounds.Left, bounds.Top, Color.Black);
+			// the bounds' position.
+			ControlPaint.DrawImageDisabled(g, bitmap, bounds.Left, bounds.Top, background);
+			bitmap.Dispose();
 		}
 
 

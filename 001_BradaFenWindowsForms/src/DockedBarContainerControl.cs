@@ -305,7 +305,7 @@ namespace BradaFen.Windows.Forms
 			base.OnSizeChanged (e);
 
 			// Skips layout while the form is minimized, where sizes are not usable.
-			if((Parent as Form).WindowState == FormWindowState.Minimized)
+			if(Parent is Form && ((Form)Parent).WindowState == FormWindowState.Minimized)
 				return;
 			((IBarContainer)this).LayoutBars();
 		}

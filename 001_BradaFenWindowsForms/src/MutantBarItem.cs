@@ -167,9 +167,9 @@ namespace BradaFen.Windows.Forms
 			if (disposing)
 			{
 				DisconnectEvents ();
-				// The wrapper removes itself from every bar of the default manager that lists it,
-				// so no bar keeps a disposed item.
-				foreach (IBar bar in CoolBarsCore.DefaultManager.Bars)
+				// The wrapper removes itself from every bar of its manager (the default one when the
+				// prototype has none left) that lists it, so no bar keeps a disposed item.
+				foreach (IBar bar in (BarManager ?? CoolBarsCore.DefaultManager).Bars)
 				{
 					if (bar.BarItems.Contains (this))
 						bar.BarItems.Remove (this);
@@ -344,13 +344,14 @@ namespace BradaFen.Windows.Forms
 		public void DrawImageShadow (System.Drawing.Image image, Graphics g, Rectangle bounds, Color background)
 		{
 			// The image is first scaled into a bitmap of exactly the bounds size because the
-			// disabled drawing call has no size argument; the background parameter is not used by
-			// this overload.
+			// disabled drawing call has no size argument.
 			Bitmap bmp = new Bitmap (bounds.Width, bounds.Height);
 			Graphics gBmp = Graphics.FromImage (bmp);
 			gBmp.DrawImage (image, 0, 0, bounds.Width, bounds.Height);
+			gBmp.Dispose ();
 
-			ControlPaint.DrawImageDisabled (g, bmp, bounds.Left, bounds.Top, Color.Black);
+			ControlPaint.DrawImageDisabled (g, bmp, bounds.Left, bounds.Top, background);
+			bmp.Dispose ();
 		}
 		#endregion
 		#endregion

@@ -284,6 +284,31 @@ namespace BradaFen.Tests
 		}
 
 		[Fact]
+		public void ACodeBindKeepsItsClicksWhileABarHasTheFocusFromItsOwner()
+		{
+			OnUi(w =>
+			{
+				var print = w.Item(new BarItem(), "Print", new ArrayList());
+				w.Bar(new MenuBar(), "Menu", Point.Empty, print).Visible = true;
+				var owner = new Panel();
+				var box = new TextBox();
+				owner.Controls.Add(box);
+				w.Form.Controls.Add(owner);
+				var bind = w.Add(new BarItemCodeBind());
+				bind.Bind("Print");
+				bind.BindingOwner = owner;
+				object sender = null;
+				bind.Click += (s, e) => sender = s;
+				w.Show();
+				box.Focus();
+				Alt();
+				Idle();
+				print.FireClick();
+				Assert.Same(print, sender);
+			});
+		}
+
+		[Fact]
 		public void ItemsAreRedrawnWhenTheyChange()
 		{
 			OnUi(w =>
@@ -325,6 +350,37 @@ namespace BradaFen.Tests
 				Mouse(w.Form, 0x202, new Point(3, 150));
 				Assert.Equal(DockStyle.Left, insert.BarControl.Parent.Dock);
 				Assert.Null(w.Bars.InputFocus);
+			});
+		}
+
+		[Fact]
+		public void TheLeftEdgeZoneStartsPastEveryLeftContainer()
+		{
+			OnUi(w =>
+			{
+				var left = Enumerable.Range(0, 2).Select(i => w.Bar(new ToolBar { DockStyle = DockStyle.Left, DockOrder = i }, "Left " + i, Point.Empty,
+					w.Item(new BarItem(), "Cut " + i, new ArrayList()))).ToArray();
+				var tools = w.Bar(new ToolBar { Floating = true, FloatingBounds = new Rectangle(300, 100, 0, 0) }, "Tools", Point.Empty, w.Item(new BarItem(), "Bold", new ArrayList()));
+				foreach (var bar in left.Concat(new[] { tools }))
+					bar.Visible = true;
+				w.Show();
+				int edge = left.Max(b => b.BarControl.Parent.Right);
+				Assert.NotSame(left[0].BarControl.Parent, left[1].BarControl.Parent);
+				Mouse(tools.DragControl, 0x201, new Point(5, 5));
+				Mouse(w.Form, 0x200, new Point(edge + 20, 150));
+				Assert.True(tools.Floating);
+				Mouse(w.Form, 0x200, new Point(edge + 4, 150));
+				Mouse(w.Form, 0x202, new Point(edge + 4, 150));
+				Assert.Equal(DockStyle.Left, tools.BarControl.Parent.Dock);
+				// A container resized outside the form, or inside another control, is laid out
+				// without the form's window state.
+				using (var panel = new Panel())
+				{
+					var box = new DockedBarContainerControl();
+					box.Width = 50;
+					panel.Controls.Add(box);
+					box.Width = 60;
+				}
 			});
 		}
 

@@ -56,6 +56,23 @@ namespace BradaFen.Tests
 		}
 
 		[Fact]
+		public void ReplacingAndClearingRelinkTheItems()
+		{
+			Owner a = new Owner(true), b = new Owner(true);
+			Item first = new Item(), second = new Item(), moved = new Item();
+			a.Items.Add(first);
+			a.Items.Add(second);
+			b.Items.Add(moved);
+			a.Items[0] = moved;
+			Assert.Null(((IOwned)first).Owner);
+			Assert.Same(a, ((IOwned)moved).Owner);
+			Assert.Empty(b.Items);
+			a.Items.Clear();
+			Assert.Null(((IOwned)moved).Owner);
+			Assert.Null(((IOwned)second).Owner);
+		}
+
+		[Fact]
 		public void RemovingAnItemOwnedElsewhereThrows()
 		{
 			Owner a = new Owner(false);

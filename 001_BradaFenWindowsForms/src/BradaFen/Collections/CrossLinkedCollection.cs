@@ -67,5 +67,31 @@ namespace BradaFen.Collections
       // The link is cleared only after a removal succeeds.
       parentProperty.SetValue(value, null);
     }
+
+    protected override void OnClear()
+    {
+      base.OnClear();
+      // Clear passes no item through OnRemove, so each link is cleared here.
+      foreach (object value in InnerList)
+      {
+        parentProperty.SetValue(value, null);
+      }
+    }
+
+    /// <summary>
+    /// As on insert, the new item leaves its previous collection first.
+    /// </summary>
+    protected override void OnSet(int index, object oldValue, object newValue)
+    {
+      smartParentProperty.SetValue(newValue, null);
+      base.OnSet(index, oldValue, newValue);
+    }
+
+    protected override void OnSetComplete(int index, object oldValue, object newValue)
+    {
+      base.OnSetComplete(index, oldValue, newValue);
+      parentProperty.SetValue(oldValue, null);
+      parentProperty.SetValue(newValue, parent);
+    }
   }
 }
