@@ -537,14 +537,18 @@ namespace BradaFen.Tests
 				var tools = w.Bar(new ToolBar(), "Tools", Point.Empty, paste, cut);
 				tools.Visible = true;
 				w.Show();
-				w.Bars.Skin = w.Bars.Skins[1];
-				// Pressed on the main part, then released on the next button of the bar.
-				Mouse(ControlOf(tools, paste), 0x201, new Point(3, 5));
-				Mouse(ControlOf(tools, cut), 0x202, new Point(3, 5));
-				Assert.Empty(clicked);
-				Mouse(ControlOf(tools, paste), 0x201, new Point(3, 5));
-				Mouse(ControlOf(tools, paste), 0x202, new Point(3, 5));
-				Assert.Equal(new[] { "Text" }, clicked.ToArray());
+				// In each skin: pressed on the main part, then released on the next button of the bar.
+				foreach (var skin in new[] { w.Bars.Skins[1], w.Bars.Skins[0] })
+				{
+					w.Bars.Skin = skin;
+					clicked.Clear();
+					Mouse(ControlOf(tools, paste), 0x201, new Point(3, 5));
+					Mouse(ControlOf(tools, cut), 0x202, new Point(3, 5));
+					Assert.Empty(clicked);
+					Mouse(ControlOf(tools, paste), 0x201, new Point(3, 5));
+					Mouse(ControlOf(tools, paste), 0x202, new Point(3, 5));
+					Assert.Equal(new[] { "Text" }, clicked.ToArray());
+				}
 			});
 		}
 

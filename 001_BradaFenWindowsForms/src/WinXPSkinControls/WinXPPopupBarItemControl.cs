@@ -60,9 +60,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus =
-					BarControl.UIParent != null ? BarControl.UIParent : 
-					BarControl;
+				BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
 			}
 			else
 				base.OnMouseMove (p);
@@ -72,9 +70,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus =
-					BarControl.UIParent != null ? BarControl.UIParent : 
-					BarControl;
+				BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
 			}
 			else
 				base.OnMouseDown (p);
@@ -84,9 +80,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus =
-					BarControl.UIParent != null ? BarControl.UIParent : 
-					BarControl;
+				BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
 			}
 			else
 				base.OnMouseUp (p);

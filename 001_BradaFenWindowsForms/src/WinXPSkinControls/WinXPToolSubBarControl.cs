@@ -25,8 +25,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 				if(ClientRectangle.Contains(p))
 					OnMouseMove(p);
 
-				// A release that closes an open popup must not also fire the default item.
-				if(!wasInPopupLoop && BarItem != null)
+				// A release that closes an open popup, or that is off the button, must not also fire
+				// the default item.
+				if(!wasInPopupLoop && BarItem != null && ClientRectangle.Contains(p))
 				{
 					IBarItem defItem = ((IBar)BarItem).DefaultItem;
 					if(defItem != null && !defItem.Disabled)
