@@ -59,6 +59,21 @@ Public Class AppCommandTests
         Return File.ReadAllLines(log)
     End Function
 
+    ' Presses OK in the next dialog with the box cleared, then, with the box as it was, acts on
+    ' the dialog if it is still up.
+    Private Shared Sub OkOnCleared(ByVal box As String, ByVal act As Action(Of Form))
+        OnModal(Sub(f)
+                    Dim kept As String = Ctl(f, box).Text
+                    Ctl(f, box).Text = ""
+                    Try
+                        Ctl(f, "ButOk").PerformClick()
+                    Catch
+                    End Try
+                    Ctl(f, box).Text = kept
+                    OnModal(act)
+                End Sub)
+    End Sub
+
     Private Shared Function TempDir() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "lmtest" & Guid.NewGuid().ToString("N"))).FullName
     End Function
@@ -112,14 +127,7 @@ Public Class AppCommandTests
                     Ctl(f, "ButOk").PerformClick()
                 End Sub
         ' OK on a cleared width keeps the dialog open for the edits.
-        OnModal(Sub(f)
-                    Ctl(f, "TextW").Text = ""
-                    Try
-                        Ctl(f, "ButOk").PerformClick()
-                    Catch
-                    End Try
-                    OnModal(edit)
-                End Sub)
+        OkOnCleared("TextW", edit)
         Click(app, "ProjectPropertiesItem")
         Assert.Equal(wav, fromFile)
         Assert.Equal(Res(app, "RES_FIRST_PAGE_CHANGED"), Message)
@@ -150,15 +158,7 @@ Public Class AppCommandTests
                     Ctl(f, "ButOk").PerformClick()
                 End Sub
         ' OK on a cleared grid size keeps the dialog open for the edits.
-        OnModal(Sub(f)
-                    Ctl(f, "TextGridH").Text = ""
-                    Try
-                        Ctl(f, "ButOk").PerformClick()
-                    Catch
-                    End Try
-                    Ctl(f, "TextGridH").Text = "10"
-                    OnModal(edit)
-                End Sub)
+        OkOnCleared("TextGridH", edit)
         Click(app, "PreferencesItem")
         Assert.Equal("10", shown)
         Using k As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\WebCreator\5.0")
