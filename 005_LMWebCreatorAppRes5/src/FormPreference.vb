@@ -66,7 +66,7 @@ Public Class FormPreference
 
     Private Sub ButOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButOk.Click
         ' A grid size that is not a number is not written, and the dialog stays open.
-        If Not IsNumeric(TextGridW.Text) Or Not IsNumeric(TextGridH.Text) Then
+        If Not (IsNumeric(TextGridW.Text) And IsNumeric(TextGridH.Text)) Then
             Me.DialogResult = DialogResult.None
             Exit Sub
         End If

@@ -78,7 +78,7 @@ Public Class FormProject
 	End Sub
 	Private Sub ButOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButOk.Click
 		' A width or height that is not a number is not stored, and the dialog stays open.
-		If Not IsNumeric(TextW.Text) Or Not IsNumeric(TextH.Text) Then
+		If Not (IsNumeric(TextW.Text) And IsNumeric(TextH.Text)) Then
 			Me.DialogResult = DialogResult.None
 			Exit Sub
 		End If

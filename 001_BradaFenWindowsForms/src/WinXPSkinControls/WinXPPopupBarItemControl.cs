@@ -60,7 +60,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
+				BarManager.InputFocus =
+					BarControl.UIParent != null ? BarControl.UIParent : 
+					BarControl;
 			}
 			else
 				base.OnMouseMove (p);
@@ -70,7 +72,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
+				BarManager.InputFocus =
+					BarControl.UIParent != null ? BarControl.UIParent : 
+					BarControl;
 			}
 			else
 				base.OnMouseDown (p);
@@ -80,7 +84,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		{
 			if(BarItem.Disabled)
 			{
-				BarManager.InputFocus = BarControl.UIParent != null ? BarControl.UIParent : BarControl;
+				BarManager.InputFocus =
+					BarControl.UIParent != null ? BarControl.UIParent : 
+					BarControl;
 			}
 			else
 				base.OnMouseUp (p);
