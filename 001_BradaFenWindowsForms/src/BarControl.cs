@@ -767,7 +767,7 @@ namespace BradaFen.Windows.Forms
 		{
 			get 
 			{
-				return (Control)this;
+				return this;
 			}
 		}
 
@@ -1052,8 +1052,7 @@ namespace BradaFen.Windows.Forms
 								}
 								break;
 							}
-							int r_width = RowWidth * rowCount + this.Skin.NonItemsLeftMargin(this) + this.Skin.NonItemsRightMargin(this);
-							Size s = new Size(r_width, this.Size.Height);
+							Size s = new Size(RowWidth * rowCount + this.Skin.NonItemsLeftMargin(this) + this.Skin.NonItemsRightMargin(this), this.Size.Height);
 							if (Size != s)
 								Size = s;
 							maxSize.Width = Width;
@@ -1293,11 +1292,11 @@ namespace BradaFen.Windows.Forms
 		{
 			if (Bar == null || BarManager == null)
 				return;
-			// Despite its name, this flag is true only outside design and customize mode. While it
-			// is true, leading and repeated separators are discarded.
-			bool inDesignMode	= !BarManager.InDesignMode && !BarManager.InCustomizeMode;	//fixes strange bug
+			// Separators are pruned only outside design and customize mode. While dropSeparator is
+			// true, leading and repeated separators are discarded.
+			bool dropSeparator	= !BarManager.InDesignMode && !BarManager.InCustomizeMode;	//fixes strange bug
 																							//when one barItem invisible and other have separator
-			bool separatorState = inDesignMode;
+			bool pruneSeparators = dropSeparator;
 			IBarBehavior behavior = (IBarBehavior)this.Behavior;
 			Control captionControl = behavior.CreateCaptionControl(this);
 			if (captionControl != null)
@@ -1335,26 +1334,26 @@ namespace BradaFen.Windows.Forms
 								if (control is BarItemControl && ((BarItemControl)control).BarItem is Separator)
 								{
 									// A separator is dropped when nothing visible came before it,
-									// or when it follows another separator. After a real item the
-									// flag resets to the mode default.
-									if (inDesignMode)
+									// or when it follows another separator. A kept separator sets
+									// the flag back to the mode default; a real item clears it.
+									if (dropSeparator)
 									{
 										control.Dispose();
 										continue;
 									}
 									else
 									{
-										inDesignMode = separatorState;
+										dropSeparator = pruneSeparators;
 									}
 								}
 								else
 								{
-									inDesignMode = false;
+									dropSeparator = false;
 								}
 							}
 							else
 							{
-								inDesignMode = false;
+								dropSeparator = false;
 							}
 							control.Visible = true;
 							Controls.Add(control);
@@ -1381,7 +1380,7 @@ namespace BradaFen.Windows.Forms
 				}
 			}
 			// Trailing separators are removed as well, outside design mode.
-			if (separatorState)
+			if (pruneSeparators)
 			{
 				while(Controls.Count > 0)
 				{
