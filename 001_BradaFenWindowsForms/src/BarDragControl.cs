@@ -369,7 +369,7 @@ namespace BradaFen.Windows.Forms
 
           // Only the first container found for each edge is kept, and the dragged bar links after
           // it.
-          Control[] edges = new Control[4]; //left, right, top, bottom
+          Control[] edges = new Control[4]; //top, right, bottom, left
 
           foreach (Control c in BarManager.MainForm.Controls)
           {

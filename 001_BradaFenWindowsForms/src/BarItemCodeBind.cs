@@ -189,9 +189,9 @@ namespace BradaFen.Windows.Forms
 			if(item == null)
 				return;
 
-			IBarItem smi = (IBarItem)item;
-			smi.SkinChanged += bindingSkinChanged;			
-			smi.BehaviorChanged += bindingBehaviorChanged;
+			IBarItem barItem = (IBarItem)item;
+			barItem.SkinChanged += bindingSkinChanged;			
+			barItem.BehaviorChanged += bindingBehaviorChanged;
 		}
 
 		/// <summary>
@@ -206,9 +206,9 @@ namespace BradaFen.Windows.Forms
 			if(item == null)
 				return;
 
-			IBarItem smi = (IBarItem)item;
-			smi.SkinChanged -= bindingSkinChanged;
-			smi.BehaviorChanged -= bindingBehaviorChanged;
+			IBarItem barItem = (IBarItem)item;
+			barItem.SkinChanged -= bindingSkinChanged;
+			barItem.BehaviorChanged -= bindingBehaviorChanged;
 			
 			// Removes the Click subscription made on the idle pass, which AttachBindingEvents
 			// never adds.
@@ -298,22 +298,22 @@ namespace BradaFen.Windows.Forms
 			// Returns false when the bound item has no check state.
 			get
 			{
-				IBarCheckItem cb = BindedItem as IBarCheckItem;
-				if(cb == null)
+				IBarCheckItem checkItem = BindedItem as IBarCheckItem;
+				if(checkItem == null)
 					return false;
 				// In design mode the value comes from BarCheckItem.GetCheckedValue, not from
 				// Checked. This assumes every IBarCheckItem here is a BarCheckItem, and the cast
 				// throws otherwise.
 				if(CoolBarsCore.DefaultManager.InDesignMode)
-					return ((BarCheckItem)cb).GetCheckedValue();
+					return ((BarCheckItem)checkItem).GetCheckedValue();
 				else
-					return cb.Checked;
+					return checkItem.Checked;
 			}
 			set
 			{
-				IBarCheckItem cb = BindedItem as IBarCheckItem;
-				if(cb != null)
-					cb.Checked = value;
+				IBarCheckItem checkItem = BindedItem as IBarCheckItem;
+				if(checkItem != null)
+					checkItem.Checked = value;
 			}
 		}
 

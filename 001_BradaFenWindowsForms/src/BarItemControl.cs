@@ -15,7 +15,7 @@ namespace BradaFen.Windows.Forms
 	internal abstract class BarItemControl : CoolBarsControlBase
 	{
 		internal static BarItemControl dragDropItem = null;
-		internal static bool inCustomizeGradDropLoop = false;
+		internal static bool inCustomizeDragDropLoop = false;
 
 		internal enum ViewState
 		{
@@ -257,7 +257,7 @@ namespace BradaFen.Windows.Forms
 				else if(control is BarItemControl)
 					index++;
 			dragDropItem = this;
-			inCustomizeGradDropLoop = true;
+			inCustomizeDragDropLoop = true;
 			DragDropEffects effect;
 			try
 			{
@@ -265,7 +265,7 @@ namespace BradaFen.Windows.Forms
 			}
 			finally
 			{
-				inCustomizeGradDropLoop = false;
+				inCustomizeDragDropLoop = false;
 			}
 			if(effect == DragDropEffects.None && dragDropItem == this && bar.AllowedDDEffects == DragDropEffects.Move)
 			{

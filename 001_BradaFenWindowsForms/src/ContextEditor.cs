@@ -22,7 +22,7 @@ namespace BradaFen.Windows.Forms
 		#region Private Declarations
 		private System.ComponentModel.Container components = null;
 		private BarCodeBind bar = null;
-		private BarControl biControl = null;
+		private BarControl barControl = null;
 		private DummyBar dummyBar = null;
 		private System.EventHandler bindingDisposedHandler = null;
 		#endregion
@@ -38,17 +38,17 @@ namespace BradaFen.Windows.Forms
 			dummyBar = new DummyBar (bar);
 			// The control is created from the prototype bar but handed the wrapper, so the
 			// wrapper's Customizable override and behavior apply to what it shows.
-			biControl = (BarControl)((Bar)dummyBar.Prototype).CreateControlEx (dummyBar);
-			biControl.Parent = this.panelHolder;
-			biControl.Location = new System.Drawing.Point (2, 2);
-			biControl.LayoutItems ();
+			barControl = (BarControl)((Bar)dummyBar.Prototype).CreateControlEx (dummyBar);
+			barControl.Parent = this.panelHolder;
+			barControl.Location = new System.Drawing.Point (2, 2);
+			barControl.LayoutItems ();
 
 			Text = (bar.Label == null ? (bar.Name == null ? "" : bar.Name) : bar.Label) + " : " + CoolBarsCore.GetString ("BarHolder");
 
-			biControl.Visible = true;
+			barControl.Visible = true;
 			LayoutControls ();
 
-			biControl.SizeChanged += new EventHandler (this.OnBarSizeChanged);
+			barControl.SizeChanged += new EventHandler (this.OnBarSizeChanged);
 		}
 
 		private void OnBarSizeChanged (object sender, EventArgs e)
@@ -62,7 +62,7 @@ namespace BradaFen.Windows.Forms
 			// 16 for margins and 4 between panel and label; a 22-pixel bar with a 32-pixel label
 			// gives 22+6+32+16+4 = 80.
 			int h = 
-				biControl.Height + 6 + 
+				barControl.Height + 6 + 
 				label.Height + 
 				16 + 4;
 
@@ -71,7 +71,7 @@ namespace BradaFen.Windows.Forms
 				// Adjusting Height by the client difference keeps the title bar and border size
 				// out of the sum; a client of 87 against 80 shrinks the window by 7.
 				Height -= ClientRectangle.Height - h;
-				panelHolder.Height = biControl.Height + 6;
+				panelHolder.Height = barControl.Height + 6;
 				label.Top = panelHolder.Bottom + 4;
 			}
 		}

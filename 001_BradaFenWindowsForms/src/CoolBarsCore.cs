@@ -15,7 +15,7 @@ using System.Runtime.Serialization.Formatters.Binary;
 
 namespace BradaFen.Windows.Forms
 {
-	internal partial class CoolBarsCore : CoolBarsComponent, IBarManager, IMessageFilter
+	internal class CoolBarsCore : CoolBarsComponent, IBarManager, IMessageFilter
 	{
 		internal static CoolBarsCodeBindBase activeDesignTimeCodeBind = null;
 		private static Bar designTimeDummy = null;
@@ -106,8 +106,8 @@ namespace BradaFen.Windows.Forms
 				if(extensions == null)
 					extensions = new System.Collections.Specialized.ListDictionary();
 
-				extensions["NormalImages"]	= (object)PackImageList(manager.NormalImages);
-				extensions["LargeImages"]	= (object)PackImageList(manager.LargeImages);
+				extensions["NormalImages"]	= PackImageList(manager.NormalImages);
+				extensions["LargeImages"]	= PackImageList(manager.LargeImages);
 			}
 			public static System.Collections.Specialized.ListDictionary PackImageList(ImageList list)
 			{
@@ -168,7 +168,7 @@ namespace BradaFen.Windows.Forms
 					focus.OnKeystroke(wParam);
 			}
 		}
-		private partial class MouseHook : Hook
+		private class MouseHook : Hook
 		{
 			private WINAPI.POINT prevPoint;
 			private IInputHandler prev;
@@ -187,13 +187,13 @@ namespace BradaFen.Windows.Forms
 
 						IInputHandler focus	= BarManager != null ? BarManager.InputFocus : null;
 						IInputHandler other	= null;
-						IntPtr controlUnderMouse = WINAPI.WindowFromPoint(mhs.pt);
-						Control ctrlunderMouse;
-						for(ctrlunderMouse = Control.FromHandle(controlUnderMouse) ;
-							!(ctrlunderMouse is IInputHandler) && ctrlunderMouse != null ;
-							ctrlunderMouse = ctrlunderMouse.Parent);
+						IntPtr hwndUnderMouse = WINAPI.WindowFromPoint(mhs.pt);
+						Control controlUnderMouse;
+						for(controlUnderMouse = Control.FromHandle(hwndUnderMouse) ;
+							!(controlUnderMouse is IInputHandler) && controlUnderMouse != null ;
+							controlUnderMouse = controlUnderMouse.Parent);
 
-						other = ctrlunderMouse as IInputHandler;
+						other = controlUnderMouse as IInputHandler;
 					
 						if((BarManager.InCustomizeMode || BarManager.InDesignMode) && !(focus is BarDragControl || focus is FloatingBarContainerControl))
 						{
@@ -221,9 +221,9 @@ namespace BradaFen.Windows.Forms
 								CallInputHandler(other, nCode, wParam, ref mhs, true);
 						}
 
-						if(wParam != (IntPtr)WINAPI.WM_NCLBUTTONUP && wParam != (IntPtr)WINAPI.WM_LBUTTONUP && BarManager.InCustomizeMode && !(BarManager.InDesignMode || BarItemControl.inCustomizeGradDropLoop || BarManager.CustomizeForm.Capture))
+						if(wParam != (IntPtr)WINAPI.WM_NCLBUTTONUP && wParam != (IntPtr)WINAPI.WM_LBUTTONUP && BarManager.InCustomizeMode && !(BarManager.InDesignMode || BarItemControl.inCustomizeDragDropLoop || BarManager.CustomizeForm.Capture))
 						{
-							if(controlUnderMouse == IntPtr.Zero || controlUnderMouse != BarManager.CustomizeForm.Handle && !WINAPI.IsChild(BarManager.CustomizeForm.Handle, controlUnderMouse))
+							if(hwndUnderMouse == IntPtr.Zero || hwndUnderMouse != BarManager.CustomizeForm.Handle && !WINAPI.IsChild(BarManager.CustomizeForm.Handle, hwndUnderMouse))
 							{
 								return (IntPtr)1;
 							}
@@ -253,19 +253,19 @@ namespace BradaFen.Windows.Forms
 				try {
 					p = handler.Control.PointToClient(new Point(mhs.pt.X, mhs.pt.Y));
 				} catch	{ return; /* location is out of control's window */}
-				if(wParam == /*WM_MOUSEMOVE*/(IntPtr)WINAPI.WM_MOUSEMOVE || wParam == /*WM_NCMOUSEMOVE*/(IntPtr)WINAPI.WM_NCMOUSEMOVE)
+				if(wParam == (IntPtr)WINAPI.WM_MOUSEMOVE || wParam == (IntPtr)WINAPI.WM_NCMOUSEMOVE)
 					handler.OnMouseMove(p);
-				else if(wParam == /*WM_LBUTTONDOWN*/(IntPtr)WINAPI.WM_LBUTTONDOWN || wParam == /*WM_NCLBUTTONDOWN*/(IntPtr)WINAPI.WM_NCLBUTTONDOWN)
+				else if(wParam == (IntPtr)WINAPI.WM_LBUTTONDOWN || wParam == (IntPtr)WINAPI.WM_NCLBUTTONDOWN)
 					handler.OnMouseDown(p);
-				else if(wParam == /*WM_LBUTTONUP,*/(IntPtr)WINAPI.WM_LBUTTONUP || wParam == /*WM_NCLBUTTONUP,*/(IntPtr)WINAPI.WM_NCLBUTTONUP)
+				else if(wParam == (IntPtr)WINAPI.WM_LBUTTONUP || wParam == (IntPtr)WINAPI.WM_NCLBUTTONUP)
 					handler.OnMouseUp(p);
-				else if(wParam == /*WM_RBUTTONDOWN*/(IntPtr)WINAPI.WM_RBUTTONDOWN || wParam == /*WM_NCRBUTTONDOWN*/(IntPtr)WINAPI.WM_NCRBUTTONDOWN)
+				else if(wParam == (IntPtr)WINAPI.WM_RBUTTONDOWN || wParam == (IntPtr)WINAPI.WM_NCRBUTTONDOWN)
 					handler.OnRMouseDown(p);
-				else if(wParam == /*WM_RBUTTONUP*/(IntPtr)WINAPI.WM_RBUTTONUP || wParam == /*WM_NCRBUTTONUP*/(IntPtr)WINAPI.WM_NCRBUTTONUP)
+				else if(wParam == (IntPtr)WINAPI.WM_RBUTTONUP || wParam == (IntPtr)WINAPI.WM_NCRBUTTONUP)
 					handler.OnRMouseUp(p);
-				else if(wParam == /*WM_MBUTTONDOWN */(IntPtr)WINAPI.WM_MBUTTONDOWN || wParam == /*WM_NCMBUTTONDOWN*/(IntPtr)WINAPI.WM_NCMBUTTONDOWN)
+				else if(wParam == (IntPtr)WINAPI.WM_MBUTTONDOWN || wParam == (IntPtr)WINAPI.WM_NCMBUTTONDOWN)
 					handler.OnMMouseDown(p);
-				else if(wParam == /*WM_MBUTTONUP*/(IntPtr)WINAPI.WM_MBUTTONUP || wParam == /*WM_NCMBUTTONUP*/(IntPtr)WINAPI.WM_NCMBUTTONUP)
+				else if(wParam == (IntPtr)WINAPI.WM_MBUTTONUP || wParam == (IntPtr)WINAPI.WM_NCMBUTTONUP)
 					handler.OnMMouseUp(p);
 			}
 		}
@@ -541,10 +541,10 @@ namespace BradaFen.Windows.Forms
 			}
 		}
 
-		static private ResourceManager srm = new ResourceManager("strings", typeof(CoolBarsCore).Assembly);
+		static private ResourceManager stringResources = new ResourceManager("strings", typeof(CoolBarsCore).Assembly);
 		public static string GetString(string name)
 		{
-			return srm.GetString(name);
+			return stringResources.GetString(name);
 		}
 
 		private bool disableCustomization = false;
@@ -1313,7 +1313,7 @@ namespace BradaFen.Windows.Forms
 		{
 			if(m.Msg == WM_SYSKEYDOWN)
 			{
-				if(((IntPtr)m.WParam).ToInt32() == WINAPI.VK_MENU || ((IntPtr)m.WParam).ToInt32() == WINAPI.VK_F10)
+				if(m.WParam.ToInt32() == WINAPI.VK_MENU || m.WParam.ToInt32() == WINAPI.VK_F10)
 				{
 					if(InCustomizeMode || InDesignMode)
 						return true;
@@ -1323,7 +1323,7 @@ namespace BradaFen.Windows.Forms
 			}
 			if(m.Msg == WM_SYSKEYUP)
 			{
-				if(((IntPtr)m.WParam).ToInt32() == WINAPI.VK_MENU || ((IntPtr)m.WParam).ToInt32() == WINAPI.VK_F10)
+				if(m.WParam.ToInt32() == WINAPI.VK_MENU || m.WParam.ToInt32() == WINAPI.VK_F10)
 				{
 					if(InCustomizeMode || InDesignMode)
 						return true;
@@ -1347,7 +1347,7 @@ namespace BradaFen.Windows.Forms
 		private void ResetSkins()
 		{
 			// reload bar manager resources
-			srm = new ResourceManager("strings", typeof(CoolBarsCore).Assembly);
+			stringResources = new ResourceManager("strings", typeof(CoolBarsCore).Assembly);
 			// reset winxp and win2k skins
 			WinXPSkin.Reset();
 			Win2KSkin.Reset();
