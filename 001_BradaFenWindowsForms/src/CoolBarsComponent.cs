@@ -48,9 +48,9 @@ namespace BradaFen.Windows.Forms
 
 		protected virtual void DoDesignTimeContext(Point p)
 		{
-			IBar ib = CreateDesignTimeContext();
-			if(ib == null) return;
-			ib.Popup(p);
+			IBar context = CreateDesignTimeContext();
+			if(context == null) return;
+			context.Popup(p);
 		}
 
 		protected virtual IBar CreateDesignTimeContext()
@@ -217,11 +217,10 @@ namespace BradaFen.Windows.Forms
 			return new Snapshot(this);
 		}
 
-		protected override void RestoreFromCoolBarsItemSnapshot(object __snapshot, SnapshotRestoreStep step)
+		protected override void RestoreFromCoolBarsItemSnapshot(object _snapshot, SnapshotRestoreStep step)
 		{
-			base.RestoreFromCoolBarsItemSnapshot (__snapshot, step);
-			if(__snapshot == null) return;
-			CoolBarsItemSnapshot _snapshot = (CoolBarsItemSnapshot)__snapshot;
+			base.RestoreFromCoolBarsItemSnapshot (_snapshot, step);
+			if(_snapshot == null) return;
 			// A snapshot of the base type here throws InvalidCastException, so callers must pass a
 			// Snapshot made by this class or a subclass.
 			Snapshot snapshot = (Snapshot)_snapshot;
@@ -418,13 +417,13 @@ namespace BradaFen.Windows.Forms
 			PropertyInfo pi = BarManager.GetType().GetProperty(list);
 			// The property is looked up by name through reflection, so a manager type without it
 			// makes pi null.
-			ImageList icc = (ImageList)pi.GetValue(BarManager, new object[0]);
+			ImageList imageList = (ImageList)pi.GetValue(BarManager, new object[0]);
 			
-			if(icc == null) return null;
+			if(imageList == null) return null;
 			// An index past the end of the list yields no image instead of throwing.
-			if(icc.Images.Count <= ImageIndex) return null;
+			if(imageList.Images.Count <= ImageIndex) return null;
 
-			return icc.Images[ImageIndex];
+			return imageList.Images[ImageIndex];
 		}
 	
 		[Browsable(false)]
@@ -457,16 +456,16 @@ namespace BradaFen.Windows.Forms
 
 			// try one
 			PropertyInfo pi = BarManager.GetType().GetProperty(one);
-			ImageList icc = (ImageList)pi.GetValue(BarManager, new object[0]);
+			ImageList imageList = (ImageList)pi.GetValue(BarManager, new object[0]);
 			
-			if(icc != null && icc.Images.Count > ImageIndex)
-				return icc;
+			if(imageList != null && imageList.Images.Count > ImageIndex)
+				return imageList;
 
 			pi = BarManager.GetType().GetProperty(two);
-			icc = (ImageList)pi.GetValue(BarManager, new object[0]);
+			imageList = (ImageList)pi.GetValue(BarManager, new object[0]);
 
-			if(icc != null && icc.Images.Count > ImageIndex)
-				return icc;
+			if(imageList != null && imageList.Images.Count > ImageIndex)
+				return imageList;
 
 			return null;
 		}
@@ -790,14 +789,14 @@ namespace BradaFen.Windows.Forms
 
 		public static void MakeCollectionSnapshot(CoolBarsItemSnapshots collection, ICollection source)
 		{
-			ICoolBarsSerializable _item;
+			ICoolBarsSerializable serializable;
 			CoolBarsItemSnapshot snapshot;
 			foreach(object item in source)
 			{
-				_item = item as ICoolBarsSerializable;
-				if( _item != null)
+				serializable = item as ICoolBarsSerializable;
+				if( serializable != null)
 				{
-					snapshot = (CoolBarsItemSnapshot)_item.MakeSnapshot();
+					snapshot = (CoolBarsItemSnapshot)serializable.MakeSnapshot();
 					if(snapshot != null) collection.Add(snapshot);
 				}
 			}
