@@ -47,8 +47,8 @@ namespace BradaFen.Example
 			menu.Fixed = true;
 			menu.BarItems.Add(Menu("&File", newItem, separator, Item(new BarItem(), "E&xit", -1, Shortcut.None)));
 			menu.BarItems.Add(Menu("&Edit", cut, copy, paste));
-			menu.BarItems.Add(Menu("&View", skin2000, (IBarItem)bars.Bars["__BarListItem"], separator, bars.BarItems["__DefaultCustomize"]));
-			menu.BarItems.Add(Menu("&Window", (IBarItem)bars.Bars["__DefaultWindowList"]));
+			menu.BarItems.Add(Menu("&View", skin2000, bars.Bars["__BarListItem"], separator, bars.BarItems["__DefaultCustomize"]));
+			menu.BarItems.Add(Menu("&Window", bars.Bars["__DefaultWindowList"]));
 			menu.Visible = true;
 			Bar tools = new BradaFen.Windows.Forms.ToolBar();
 			tools.Name = tools.Label = "Standard";

@@ -31,9 +31,7 @@ namespace BradaFen.Windows.Forms
         return base.CreateControl(bar, topInterface);
       }
 
-      Control[] controls = new Control[] { ((BarControl)bar).Bar.BarSkin.CreateSeparator(bar, topInterface) };            
-
-      return controls;
+      return new Control[] { ((BarControl)bar).Bar.BarSkin.CreateSeparator(bar, topInterface) };
     }
 
     public override string TooltipText

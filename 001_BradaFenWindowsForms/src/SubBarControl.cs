@@ -218,8 +218,8 @@ namespace BradaFen.Windows.Forms
 						items.BarItems.Add(((BarItemControl)control).BarItem);
 			if(!BarManager.DisableCustomization)
 			{
-				items.BarItems.Add((IBarItem)((ISearchable)BarManager.BarItems).Find(Separator.predefinedGuid));
-				items.BarItems.Add((IBarItem)((ISearchable)BarManager.BarItems).Find(CustomizeBarItem.predefinedGuid));
+				items.BarItems.Add((IBarItem)BarManager.BarItems.Find(Separator.predefinedGuid));
+				items.BarItems.Add((IBarItem)BarManager.BarItems.Find(CustomizeBarItem.predefinedGuid));
 			}
 			BarControl popup = items.BarItems.Count == 0 ? null : ((IBarInternal)items).Popup(this);
 			if(popup == null)
