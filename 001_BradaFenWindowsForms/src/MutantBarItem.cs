@@ -547,13 +547,13 @@ namespace BradaFen.Windows.Forms
 		/// sender parameter the instance itself.
 		/// </summary>
 		/// <param name="sender">Sender object.</param>
-		/// <param name="e">The arguments.</param>
-		protected virtual void OnPrototypePropertyChanged (object sender, PropertyInfo e)
+		/// <param name="propertyInfo">The property information.</param>
+		protected virtual void OnPrototypePropertyChanged (object sender, PropertyInfo propertyInfo)
 		{
 			// Forwards the prototype's change notification with the wrapper as sender and the same
 			// property information.
 			if (PropertyChanged != null)
-				PropertyChanged (this, e);
+				PropertyChanged (this, propertyInfo);
 		}
 
 		/// <summary>
