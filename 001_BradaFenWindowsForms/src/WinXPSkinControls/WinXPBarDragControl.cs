@@ -67,7 +67,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		private void OnParentSizeChanged(object sender, EventArgs e)
 		{
 			// The handle stays 5 pixels thick and spans the parent's size less 4.
-			if(BarControl.BarItemsLayout == BarItemsLayout.Horisontal)
+			if(BarControl.BarItemsLayout == BarItemsLayout.Horizontal)
 				Size = new Size(5, Parent.Size.Height - 4);
 			else
 				Size = new Size(Parent.Size.Width - 4, 5);

@@ -42,7 +42,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 					SystemColors.MenuText, Parent.BackColor);
 	
 				// A 2-pixel margin on every side; a 7-pixel-high item gives a 3-pixel-high strip.
-				if(Impl.BarControl.BarItemsLayout == BarItemsLayout.Horisontal)
+				if(Impl.BarControl.BarItemsLayout == BarItemsLayout.Horizontal)
 					graphics.FillRectangle(brush, 2, 2, 3, Height - 4);
 				else
 					graphics.FillRectangle(brush, 2, 2, Width - 4, 3);

@@ -39,7 +39,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 			{
 				// On a horizontal bar the line runs vertically, and the other way on a vertical
 				// bar.
-				if(Impl.BarControl.BarItemsLayout == BarItemsLayout.Horisontal)
+				if(Impl.BarControl.BarItemsLayout == BarItemsLayout.Horizontal)
 					graphics.DrawLine(WinXPSkin.Pens.Separator, 3, 0, 3, Height);
 				else
 					graphics.DrawLine(WinXPSkin.Pens.Separator, 0, 3, Width, 3);

@@ -54,7 +54,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 					Graphics g = CreateGraphics();
 					// Text plus 10 pixels along the bar and 4 across it, e.g. text measuring 30.2
 					// by 13.1 gives 41 by 18 horizontally.
-					if(BarItemsLayout == BarItemsLayout.Horisontal)
+					if(BarItemsLayout == BarItemsLayout.Horizontal)
 					{
 						SizeF size = g.MeasureString (Text, Font, int.MaxValue, WinXPSkin.StringFormats.MenuTextHorizontal);
 						g.Dispose();
@@ -71,7 +71,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 
 			public override void DrawContent (Graphics graphics)
 			{
-				if(BarItemsLayout == BarItemsLayout.Horisontal)
+				if(BarItemsLayout == BarItemsLayout.Horizontal)
 				{
 					SizeF size = graphics.MeasureString (Text, Font, int.MaxValue, WinXPSkin.StringFormats.MenuTextHorizontal);
 					// Text starts 6 pixels in and is centred across the bar; the 6 matches half of
