@@ -110,12 +110,12 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 			{
 				// Checked items get the focus frame even when not highlighted, so the button reads
 				// as held down.
-				IBarCheckItem m_item = this.BarItem as IBarCheckItem;
-				bool m_checked = false;
-				if(m_item != null)
+				IBarCheckItem checkItem = this.BarItem as IBarCheckItem;
+				bool isChecked = false;
+				if(checkItem != null)
 				{
-					m_checked = m_item.Checked;
-					if(m_checked && !IsHighlighted)
+					isChecked = checkItem.Checked;
+					if(isChecked && !IsHighlighted)
 						base.DrawFocusRect (graphics);
 				}
 
@@ -136,7 +136,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 						{
 							// Pressed with the mouse still over it, or checked, shifts the image
 							// one pixel right and down to look sunken.
-							if ((IsPressed && IsMouseOver) || m_checked)
+							if ((IsPressed && IsMouseOver) || isChecked)
 							{
 								imageRectangle.Offset(3,(Size.Height-imageRectangle.Height)/2+1);
 								this.BarItem.DrawImage(graphics, imageRectangle);
@@ -160,7 +160,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 						// The text starts 2 pixels past the image; with no image Right is 0 and it
 						// starts at x = 2.
 						Point p = new Point(imageRectangle.Right + 2, (Size.Height - (int)sz.Height)/2);
-						if((IsPressed && IsMouseOver) || m_checked)
+						if((IsPressed && IsMouseOver) || isChecked)
 							p.Offset (1, 1);
 						if(this.BarItem.Disabled==true)
 						{
@@ -185,7 +185,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 						}
 						else
 						{
-							if ((IsPressed && IsMouseOver) || m_checked)
+							if ((IsPressed && IsMouseOver) || isChecked)
 							{
 								imageRectangle.Offset((Size.Width-imageRectangle.Width)/2+1, 3);
 								this.BarItem.DrawImage(graphics, imageRectangle);
@@ -206,7 +206,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 						// Vertical text is centred across the width and starts 2 pixels below the
 						// image.
 						Point p = new Point((Size.Width - (int)sz.Width)/2, imageRectangle.Bottom+2);
-						if((IsPressed && IsMouseOver) || m_checked)
+						if((IsPressed && IsMouseOver) || isChecked)
 							p.Offset (1, 1);
 						if(this.BarItem.Disabled==true)
 						{

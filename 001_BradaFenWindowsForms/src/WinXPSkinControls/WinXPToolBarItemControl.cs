@@ -143,13 +143,13 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 			{
 				IBarCheckItem checkItem = BarItem as IBarCheckItem;
 
-				bool isActuallyHighlighted = false;
+				bool isChecked = false;
 				if(checkItem != null)
 				{
-					isActuallyHighlighted = checkItem.Checked;
+					isChecked = checkItem.Checked;
 					// A checked item draws its check background even when not hovered. When
 					// hovered, the base has already drawn the highlight.
-					if(isActuallyHighlighted && !IsHighlighted)
+					if(isChecked && !IsHighlighted)
 						DrawFocusRect(graphics);
 				}
 				Rectangle dr = Rectangle.Empty;
@@ -164,7 +164,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 							dr.Offset(3,  (Size.Height -  dr.Height) / 2);
 							((ICoolBarsUIItem)BarItem).DrawImageShadow(graphics, dr, WinXPSkin.Colors.BarControlBack);
 						}
-						else if(!IsHighlighted || (IsPressed && IsMouseOver) || isActuallyHighlighted)
+						else if(!IsHighlighted || (IsPressed && IsMouseOver) || isChecked)
 						{
 							dr.Offset(3,  (Size.Height -  dr.Height) / 2);
 							BarItem.DrawImage(graphics, dr);
@@ -202,7 +202,7 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 							dr.Offset((Size.Width - dr.Width) / 2, 3);
 							((ICoolBarsUIItem)BarItem).DrawImageShadow(graphics, dr,  WinXPSkin.Colors.BarControlBack);
 						}
-						else if(!IsHighlighted || (IsPressed && IsMouseOver) || isActuallyHighlighted)
+						else if(!IsHighlighted || (IsPressed && IsMouseOver) || isChecked)
 						{
 							dr.Offset((Size.Width - dr.Width) / 2, 3);
 							BarItem.DrawImage(graphics, dr);
