@@ -15,7 +15,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
     public override void OnMouseUp(Point p)
     {
       // Popup state is captured before the base handler, which may open or close the popup loop.
-      bool ipl = IsInPopupLoop;
+      bool wasInPopupLoop = IsInPopupLoop;
       base.OnMouseUp (p);
       if(!IsInPopupLoop && InputFocused)
       {
@@ -26,12 +26,12 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
         }
         // The default item fires only when the release, on the button, ends a press that did not
         // start a popup and it is enabled.
-        if(!ipl && BarItem != null && ClientRectangle.Contains(p))
+        if(!wasInPopupLoop && BarItem != null && ClientRectangle.Contains(p))
         {
-          IBarItem di = ((IBar)BarItem).DefaultItem;
-          if(di != null && !di.Disabled)
+          IBarItem defItem = ((IBar)BarItem).DefaultItem;
+          if(defItem != null && !defItem.Disabled)
           {
-            di.FireClick();
+            defItem.FireClick();
           }
         }
       }
@@ -47,10 +47,10 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 
     public override void OnMouseDown(Point p)
     {
-      IBarItem di = ((IBar)BarItem).DefaultItem;
+      IBarItem defItem = ((IBar)BarItem).DefaultItem;
       // Outside combined mode, during customizing or an open popup, or without a usable default
       // item, the whole button acts as a plain drop-down.
-      if(InCustomizeMode || IsInPopupLoop || di == null || di.Disabled || !Combined)
+      if(InCustomizeMode || IsInPopupLoop || defItem == null || defItem.Disabled || !Combined)
       {
         base.OnMouseDown(p);
         return;
