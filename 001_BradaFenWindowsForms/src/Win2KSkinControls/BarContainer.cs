@@ -210,7 +210,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 					minSize.Width += 3;
 					// Leaves room for two square buttons as wide as the text is high, plus 3
 					// pixels.
-					minSize.Width += (int)(minSize.Height * 2);
+					minSize.Width += minSize.Height * 2;
 					return minSize;
 				}
 			}
@@ -238,7 +238,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 			}
 
 			protected override void Dispose(bool disposing) {
-				if (disposing && (object)this.BarItem != null) {
+				if (disposing && this.BarItem != null) {
 					((IDisposable)this.BarItem).Dispose();
 				}
 
@@ -336,7 +336,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 
 			public override void OnKeystroke(IntPtr vkCode) {
 				// Escape inside the popup loop releases input focus instead of passing the key on.
-				if (vkCode == new IntPtr(0x1B) && this.IsInPopupLoop) { // VK_ESCAPE
+				if (vkCode == (IntPtr)Keys.Escape && this.IsInPopupLoop) {
 					BarManager.InputFocus = null;
 				} else
 					base.OnKeystroke(vkCode);

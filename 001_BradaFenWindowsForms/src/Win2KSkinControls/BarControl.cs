@@ -131,8 +131,7 @@ namespace BradaFen.Windows.Forms.Win2KSkinControls
 
 			base.LayoutItems();
 
-			int nBPC = Bar.BarItems.Count;
-			if (nBPC > 0) {
+			if (Bar.BarItems.Count > 0) {
 				// Every item is stretched to the full popup width, e.g. parts 24 + 80 + 18 give
 				// 122.
 				this.Width = LeftPartWidth + MiddlePartWidth + RightPartWidth;
