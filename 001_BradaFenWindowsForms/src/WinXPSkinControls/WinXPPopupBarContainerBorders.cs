@@ -72,9 +72,9 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 	/// Border that opens a gap where the popup meets the item that opened it, so the item and the
 	/// popup look like one shape.
 	/// </summary>
-	internal class WinXPPopupBarContainerBorder2 : WinXPPopupBarContainerBorder
+	internal class WinXPPopupBarContainerGapBorder : WinXPPopupBarContainerBorder
 	{
-		public WinXPPopupBarContainerBorder2(DockStyle dock):base(dock)
+		public WinXPPopupBarContainerGapBorder(DockStyle dock):base(dock)
 		{
 		}
 
@@ -132,28 +132,28 @@ namespace BradaFen.Windows.Forms.WinXPSkinControls
 		}
 	}
 	
-	internal class WinXPPopupBarContainerTopBorder : WinXPPopupBarContainerBorder2 
+	internal class WinXPPopupBarContainerTopBorder : WinXPPopupBarContainerGapBorder 
 	{
 		public WinXPPopupBarContainerTopBorder() : base(DockStyle.Top)
 		{
 		}
 	}
 
-	internal class WinXPPopupBarContainerBottomBorder : WinXPPopupBarContainerBorder2 
+	internal class WinXPPopupBarContainerBottomBorder : WinXPPopupBarContainerGapBorder 
 	{
 		public WinXPPopupBarContainerBottomBorder() : base(DockStyle.Bottom)
 		{
 		}
 	}
 
-	internal class WinXPPopupBarContainerLeftBorder : WinXPPopupBarContainerBorder2 
+	internal class WinXPPopupBarContainerLeftBorder : WinXPPopupBarContainerGapBorder 
 	{
 		public WinXPPopupBarContainerLeftBorder() : base(DockStyle.Left)
 		{
 		}
 	}
 
-	internal class WinXPPopupBarContainerRightBorder : WinXPPopupBarContainerBorder2 
+	internal class WinXPPopupBarContainerRightBorder : WinXPPopupBarContainerGapBorder 
 	{
 		public WinXPPopupBarContainerRightBorder() : base(DockStyle.Right)
 		{
