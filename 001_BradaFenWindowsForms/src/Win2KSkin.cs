@@ -118,11 +118,9 @@ namespace BradaFen.Windows.Forms
         {
             get
             {
-                Image image = null;
                 ResourceManager rm = new ResourceManager("Windows2KSkin", typeof(Win2KSkin).Assembly);
                 ResourceSet resources = rm.GetResourceSet(new CultureInfo("en"), true, true);
-                image = (Image)resources.GetObject("PREVIEWIMAGE");
-                return image;
+                return (Image)resources.GetObject("PREVIEWIMAGE");
             }
         }
 

@@ -116,8 +116,7 @@ namespace BradaFen.Windows.Forms
 				ResourceManager rm = new ResourceManager("WindowsXPSkin", typeof(WinXPSkin).Assembly);
 				ResourceSet resources = rm.GetResourceSet(new CultureInfo("en"), true, true);
 
-				Image image = (Image)resources.GetObject("PREVIEWIMAGE");
-				return image;
+				return (Image)resources.GetObject("PREVIEWIMAGE");
 			}
 		}
 
