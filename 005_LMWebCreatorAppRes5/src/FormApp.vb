@@ -206,10 +206,10 @@ Public Class FormApp
         m_apputil = New LMHypAppWRP5.CLMAppUtil
         m_apputil.Init(Application.ExecutablePath)
 
-        Dim Right As Long
+        Dim heightValue As Long
         Dim topValue As Long
-        Dim Left As Long
-        Dim Bottom As Long
+        Dim leftValue As Long
+        Dim widthValue As Long
         Dim max As Long
 
         m_preference = New LMHypAppWRP5.CLMPreference
@@ -286,14 +286,13 @@ Public Class FormApp
         'lecture de la taille et la position de la fenetre dans les prefs
         OpenFile.m_kernel = m_bidonkernel
         ' The values arrive in the order max, left, top, width, height. FormApp_SizeChanged passes
-        ' SetApplicationBound the same order. Despite their names, Bottom holds the width and
-        ' Right holds the height.
-        m_preference.GetApplicationBound(max, Left, topValue, Bottom, Right)
+        ' SetApplicationBound the same order.
+        m_preference.GetApplicationBound(max, leftValue, topValue, widthValue, heightValue)
 
-        Me.Left = Left
+        Me.Left = leftValue
         Me.Top = topValue
-        Me.Width = Bottom
-        Me.Height = Right
+        Me.Width = widthValue
+        Me.Height = heightValue
         ' The bounds are kept as saved: no font scaling when the form loads.
         Me.AutoScale = False
         ' The maximized flag is applied on first activation, not here.
@@ -1366,16 +1365,16 @@ Public Class FormApp
         ' Bar state is saved first, while the bars and check items still exist.
         SaveCoolbarsState()
         m_apputil.StopHookingBackground()
-        Dim Right As Long
+        Dim heightValue As Long
+        Dim widthValue As Long
+        Dim leftValue As Long
         Dim topValue As Long
-        Dim Left As Long
-        Dim Bottom As Long
         Dim max As Long
 
         ' The bounds are read and written back in the same positions, so only the maximized flag
         ' changes here. The stored bounds themselves come from FormApp_SizeChanged and
         ' FormApp_Move.
-        m_preference.GetApplicationBound(max, Left, Bottom, topValue, Right)
+        m_preference.GetApplicationBound(max, leftValue, topValue, widthValue, heightValue)
         max = 0
         ' A window that is minimized at close is stored as not maximized.
         If Me.WindowState = FormWindowState.Maximized Then
@@ -1383,7 +1382,7 @@ Public Class FormApp
         Else
             'cas ou la fenetre etait minimisé avant de fermer
         End If
-        m_preference.SetApplicationBound(max, Left, Bottom, topValue, Right)
+        m_preference.SetApplicationBound(max, leftValue, topValue, widthValue, heightValue)
         m_preference.Save()
 
         m_diffusion.Dispose()
