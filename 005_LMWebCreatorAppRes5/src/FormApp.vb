@@ -361,16 +361,16 @@ Public Class FormApp
         ' Must exist before any document opens, since OpenDocument and FormApp_MdiChildActivate
         ' call into it.
         m_FormToolbarElements = New FormToolObjects(Me)
-        Dim TEMPONAME As Crownwood.Magic.Docking.Content
-        TEMPONAME = m_manager.Contents.Add(m_FormToolbarElements, m_ResMan.GetString("RES_TOOLBARTITLE"), ImageList, 0)
-        TEMPONAME.DisplaySize = New System.Drawing.Size(200, 100)
+        Dim toolContent As Crownwood.Magic.Docking.Content
+        toolContent = m_manager.Contents.Add(m_FormToolbarElements, m_ResMan.GetString("RES_TOOLBARTITLE"), ImageList, 0)
+        toolContent.DisplaySize = New System.Drawing.Size(200, 100)
 
-        TEMPONAME.CaptionBar = True
-        TEMPONAME.CloseButton = True
-        TEMPONAME.Control.BackColor = System.Drawing.SystemColors.Control
-        TEMPONAME.Control.ForeColor = System.Drawing.SystemColors.ControlText
+        toolContent.CaptionBar = True
+        toolContent.CloseButton = True
+        toolContent.Control.BackColor = System.Drawing.SystemColors.Control
+        toolContent.Control.ForeColor = System.Drawing.SystemColors.ControlText
 
-        m_manager.AddContentWithState(TEMPONAME, Crownwood.Magic.Docking.State.DockRight)
+        m_manager.AddContentWithState(toolContent, Crownwood.Magic.Docking.State.DockRight)
 
         ' Command-line projects are opened only now, after the tool window exists.
         Dim filenames As String() = GetCommandLineArgs()
@@ -501,8 +501,7 @@ Public Class FormApp
 
             SelectAllItem.Disabled = Not (iseditpage)
 
-            Dim ispastinf As Object = GetClipboardPasteInfo()
-            PasteItem.Disabled = Not (ispastinf And (isplaypage Or iseditpage))
+            PasteItem.Disabled = Not (GetClipboardPasteInfo() And (isplaypage Or iseditpage))
             LinkItem.Disabled = Not (isplaypage Or iseditpage)
             PagePropertiesItem.Disabled = Not (isplaypage Or iseditpage)
             ElementsPropertiesItem.Disabled = Not (isplaypage Or iseditpage)
@@ -549,8 +548,6 @@ Public Class FormApp
     ''' no arguments the single element is empty, and nothing opens.
     ''' </summary>
     Public Function GetCommandLineArgs() As String()
-        Dim Sep As String = " "
-
         Dim Cmd As String = Command()
         Dim Filenames(0) As String
 
@@ -614,7 +611,7 @@ Public Class FormApp
 
         Dim newitem As FileItem
 
-        Dim ob As Object
+        Dim placeholderItem As Object
 
         ' The upper bound is evaluated once, so removing index 0 that many times empties the list.
         For i = 0 To FileRecentProjectPopup.BarItems.Count - 1
@@ -646,11 +643,11 @@ Public Class FormApp
         ' A placeholder keeps the submenu from being empty. It has no click handler.
         If FileRecentProjectPopup.BarItems.Count = 0 Then
 
-            ob = New BradaFen.Windows.Forms.BarItem
-            ob.Label = m_ResMan.GetString("RES_EMPTYRECENT")
-            ob.Name = ob.Label
+            placeholderItem = New BradaFen.Windows.Forms.BarItem
+            placeholderItem.Label = m_ResMan.GetString("RES_EMPTYRECENT")
+            placeholderItem.Name = placeholderItem.Label
 
-            FileRecentProjectPopup.BarItems.Add(ob)
+            FileRecentProjectPopup.BarItems.Add(placeholderItem)
         End If
     End Sub
 
@@ -662,7 +659,7 @@ Public Class FormApp
         Dim i As Object
         Dim project As FormDocument
         Dim newchild As FormDocument
-        Dim TP As Object
+        Dim kernelObject As Object
         Dim c As Char
         Dim NewName As String
 
@@ -705,10 +702,10 @@ Public Class FormApp
             Exit Sub
         Else
             ' The kernel passes through an Object variable and is written back. Whatever
-            ' SetKenelPreference leaves in TP becomes the document's kernel.
-            TP = newchild.m_kernel
-            m_preference.SetKenelPreference(TP)
-            newchild.m_kernel = TP
+            ' SetKenelPreference leaves in kernelObject becomes the document's kernel.
+            kernelObject = newchild.m_kernel
+            m_preference.SetKenelPreference(kernelObject)
+            newchild.m_kernel = kernelObject
 
             ' The history is updated only after a successful load.
             m_preference.SetHistoryFile(ProjetName)
@@ -771,7 +768,7 @@ Public Class FormApp
     Public Sub PreferencesItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim PreferenceForm As FormPreference
         PreferenceForm = New FormPreference
-        Dim Temp As Object
+        Dim kernelObject As Object
         Dim child As FormDocument
         Dim i
 
@@ -785,9 +782,9 @@ Public Class FormApp
             UpdateMenuRecentProjects()
             For i = 0 To Me.MdiChildren.Length - 1
                 child = MdiChildren(i)
-                Temp = child.m_kernel
-                m_preference.SetKenelPreference(Temp)
-                child.m_kernel = Temp
+                kernelObject = child.m_kernel
+                m_preference.SetKenelPreference(kernelObject)
+                child.m_kernel = kernelObject
                 child.m_kernel.Refresh()
             Next
         End If
@@ -1561,14 +1558,14 @@ Public Class FormApp
             state = 0
         End If
 
-        Dim TP As Object
+        Dim kernelObject As Object
         m_preference.GridActive = state
 
         For i = 0 To MdiChildren.Length - 1
             child = MdiChildren(i)
-            TP = child.m_kernel
-            m_preference.SetKenelPreference(TP)
-            child.m_kernel = TP
+            kernelObject = child.m_kernel
+            m_preference.SetKenelPreference(kernelObject)
+            child.m_kernel = kernelObject
         Next
     End Sub
 
@@ -1584,14 +1581,14 @@ Public Class FormApp
             state = 0
         End If
 
-        Dim TP As Object
+        Dim kernelObject As Object
         m_preference.GridVisible = state
 
         For i = 0 To MdiChildren.Length - 1
             child = MdiChildren(i)
-            TP = child.m_kernel
-            m_preference.SetKenelPreference(TP)
-            child.m_kernel = TP
+            kernelObject = child.m_kernel
+            m_preference.SetKenelPreference(kernelObject)
+            child.m_kernel = kernelObject
             ' Repaints the play panel so the grid change shows at once.
             child.panelPlay.Refresh()
         Next
@@ -2785,10 +2782,10 @@ Public Class FormApp
             Me.Label = TruncName
             Me.Name = TruncName
             Me.m_Filename = FileName
-            AddHandler Me.Click, AddressOf ClickDummy
+            AddHandler Me.Click, AddressOf OpenFileOnClick
         End Sub
 
-        Private Sub ClickDummy(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OpenFileOnClick(ByVal sender As Object, ByVal e As System.EventArgs)
             m_formapp.OpenDocument(m_Filename)
         End Sub
     End Class
