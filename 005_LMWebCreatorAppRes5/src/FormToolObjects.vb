@@ -125,12 +125,12 @@ Public Class FormToolObjects
         End If
         Dim i As Integer
         ' The pages are searched from the project file's directory. For "C:\site\p.prj", i is 8
-        ' and name is "C:\site". The filename needs at least one separator, since with none Mid
-        ' gets a length of -1.
+        ' and projectDirectory is "C:\site". The filename needs at least one separator, since
+        ' with none Mid gets a length of -1.
         i = InStrRev(Doc.m_project.filename, Path.DirectorySeparatorChar)
-        Dim name As String
-        name = Mid(Doc.m_project.filename, 1, i - 1)
-        ProcessDirectory(name, ListBoxPages)
+        Dim projectDirectory As String
+        projectDirectory = Mid(Doc.m_project.filename, 1, i - 1)
+        ProcessDirectory(projectDirectory, ListBoxPages)
         SelectCurrentPage()
     End Sub
 
@@ -185,11 +185,11 @@ Public Class FormToolObjects
 
         With Doc.m_kernel
 
-            Dim tmp As Object
-            Dim ObjectsCount As Integer
-            Dim retLong() As Integer
-            Dim retInt() As Integer
-            Dim retStr() As String
+            Dim iconSize As Integer
+            Dim objectIndex As Integer
+            Dim images() As Integer
+            Dim states() As Integer
+            Dim names() As String
 
             ' Every exit after this point must reset InProcess. If it stays True, every later
             ' refresh and selection sync returns early.
@@ -201,27 +201,27 @@ Public Class FormToolObjects
             Try
                 ' The icons are requested two pixels smaller than a row, and the same value is
                 ' used for width and height.
-                tmp = ListBoxObjects.ItemHeight - 2
-                .GetListObjectNameFull(retStr, retInt, retLong, CInt(tmp), CInt(tmp))
+                iconSize = ListBoxObjects.ItemHeight - 2
+                .GetListObjectNameFull(names, states, images, iconSize, iconSize)
             Catch e As Exception
                 InProcess = False
                 Exit Sub
             End Try
 
-            If retStr Is Nothing Then
+            If names Is Nothing Then
                 InProcess = False
                 Exit Sub
             End If
 
             ClearList()
 
-            If Not retStr Is Nothing Then
-                For ObjectsCount = 0 To UBound(retStr)
-                    ' retStr, retInt and retLong are parallel and read with the same index.
+            If Not names Is Nothing Then
+                For objectIndex = 0 To UBound(names)
+                    ' names, states and images are parallel and read with the same index.
                     ' Inserting at 0 reverses the kernel's order, so A, B, C from the kernel shows
                     ' as C, B, A.
-                    ListBoxObjects.Insert(0, retStr(ObjectsCount), retInt(ObjectsCount), retLong(ObjectsCount))
-                Next ObjectsCount
+                    ListBoxObjects.Insert(0, names(objectIndex), states(objectIndex), images(objectIndex))
+                Next objectIndex
             End If
 
             InProcess = False
@@ -247,11 +247,10 @@ Public Class FormToolObjects
 
         With Doc.m_kernel
 
-            Dim retStr() As String
+            Dim selectedNames() As String
 
-            Dim totalitems As Integer = 0
+            Dim itemIndex As Integer = 0
             Dim i As Integer = 0
-            Dim tmp As Object
             Dim Selected As Object
 
             If InProcess Then
@@ -260,27 +259,26 @@ Public Class FormToolObjects
             InProcess = True
 
             'Get names array of selected items
-            .GetListNameSelect(retStr)
+            .GetListNameSelect(selectedNames)
 
-            If Not retStr Is Nothing Then
-                tmp = ListBoxObjects.Items.Count
+            If Not selectedNames Is Nothing Then
                 ' Items are matched by name, so every row carrying a selected name gets selected.
                 ' Only rows whose state differs are changed.
-                For totalitems = 0 To tmp - 1
+                For itemIndex = 0 To ListBoxObjects.Items.Count - 1
                     Selected = False
-                    For i = 0 To UBound(retStr)
-                        If ListBoxObjects.GetNameItem(totalitems) = retStr(i) Then
+                    For i = 0 To UBound(selectedNames)
+                        If ListBoxObjects.GetNameItem(itemIndex) = selectedNames(i) Then
                             Selected = True
                             ' Moving i past UBound ends the inner search at the first match.
-                            i = UBound(retStr) + 1
+                            i = UBound(selectedNames) + 1
                         End If
                     Next i
-                    If Selected = False And ListBoxObjects.GetSelected(totalitems) = True Then
-                        ListBoxObjects.SetSelected(totalitems, False)
-                    ElseIf Selected = True And ListBoxObjects.GetSelected(totalitems) = False Then
-                        ListBoxObjects.SetSelected(totalitems, True)
+                    If Selected = False And ListBoxObjects.GetSelected(itemIndex) = True Then
+                        ListBoxObjects.SetSelected(itemIndex, False)
+                    ElseIf Selected = True And ListBoxObjects.GetSelected(itemIndex) = False Then
+                        ListBoxObjects.SetSelected(itemIndex, True)
                     End If
-                Next totalitems
+                Next itemIndex
             End If
 
             InProcess = False
@@ -303,22 +301,20 @@ Public Class FormToolObjects
             End If
             InProcess = True
 
-            Dim totalitems As Integer = 0
-            Dim tmp As Object
+            Dim itemIndex As Integer = 0
             Dim i As Integer = 0
-            Dim param() As String
+            Dim selectedNames() As String
 
-            tmp = ListBoxObjects.Items.Count
-            ' When no row is selected, param stays Nothing and that is what SetListNameSelect
-            ' receives.
-            For totalitems = 0 To tmp - 1
-                If ListBoxObjects.GetSelected(totalitems) Then
-                    ReDim Preserve param(i)
-                    param(i) = ListBoxObjects.GetNameItem(totalitems)
+            ' When no row is selected, selectedNames stays Nothing and that is what
+            ' SetListNameSelect receives.
+            For itemIndex = 0 To ListBoxObjects.Items.Count - 1
+                If ListBoxObjects.GetSelected(itemIndex) Then
+                    ReDim Preserve selectedNames(i)
+                    selectedNames(i) = ListBoxObjects.GetNameItem(itemIndex)
                     i += 1
                 End If
-            Next totalitems
-            .SetListNameSelect(param)
+            Next itemIndex
+            .SetListNameSelect(selectedNames)
 
             InProcess = False
         End With
@@ -332,39 +328,39 @@ Public Class FormToolObjects
 
         With Doc.m_kernel
 
-            Dim totalitems As Integer = 0
-            Dim tmp, i As Integer
-            Dim param() As String
+            Dim itemIndex As Integer = 0
+            Dim movedItem, i As Integer
+            Dim orderedNames() As String
 
             ' Set without the usual check so that RemoveAt, Insert and SetSelected below do not
             ' push a selection to the kernel while rows move.
             InProcess = True
 
-            Dim tomove As Object
-            tomove = ListBoxObjects.Items.Count
+            Dim itemCount As Object
+            itemCount = ListBoxObjects.Items.Count
             ' The loop goes upward and starts at 1 because row 0 has nothing above it. Each
             ' selected row moves once, and neighbouring selected rows keep their order.
-            For totalitems = 1 To tomove - 2
-                If ListBoxObjects.GetSelected(totalitems) Then
-                    tmp = ListBoxObjects.Items.Item(totalitems)
-                    ListBoxObjects.Items.RemoveAt(totalitems)
-                    ListBoxObjects.Items.Insert(totalitems - 1, tmp)
+            For itemIndex = 1 To itemCount - 2
+                If ListBoxObjects.GetSelected(itemIndex) Then
+                    movedItem = ListBoxObjects.Items.Item(itemIndex)
+                    ListBoxObjects.Items.RemoveAt(itemIndex)
+                    ListBoxObjects.Items.Insert(itemIndex - 1, movedItem)
                     ' RemoveAt drops the row's selection, so it is set again at the new index.
-                    ListBoxObjects.SetSelected(totalitems - 1, True)
+                    ListBoxObjects.SetSelected(itemIndex - 1, True)
                 End If
-            Next totalitems
+            Next itemIndex
 
 
             'Modification of the order of objects
             i = 0
-            tomove = ListBoxObjects.Items.Count
+            itemCount = ListBoxObjects.Items.Count
             ' The whole list is sent to OrderObjects top to bottom, not just the rows that moved.
-            For totalitems = 0 To tomove - 1
-                ReDim Preserve param(i)
-                param(i) = ListBoxObjects.GetNameItem(totalitems)
+            For itemIndex = 0 To itemCount - 1
+                ReDim Preserve orderedNames(i)
+                orderedNames(i) = ListBoxObjects.GetNameItem(itemIndex)
                 i = i + 1
-            Next totalitems
-            .OrderObjects(param)
+            Next itemIndex
+            .OrderObjects(orderedNames)
 
             InProcess = False
 
@@ -379,34 +375,34 @@ Public Class FormToolObjects
 
         With Doc.m_kernel
 
-            Dim totalitems As Integer = 0
-            Dim tmp, i As Integer
-            Dim param() As String
+            Dim itemIndex As Integer = 0
+            Dim movedItem, i As Integer
+            Dim orderedNames() As String
 
             InProcess = True
 
-            Dim tomove As Object
-            tomove = ListBoxObjects.Items.Count
+            Dim itemCount As Object
+            itemCount = ListBoxObjects.Items.Count
             ' The loop goes downward so that a row just moved down is not met again and moved a
             ' second time.
-            For totalitems = tomove - 3 To 0 Step -1
-                If ListBoxObjects.GetSelected(totalitems) Then
-                    tmp = ListBoxObjects.Items.Item(totalitems)
-                    ListBoxObjects.Items.RemoveAt(totalitems)
-                    ListBoxObjects.Items.Insert(totalitems + 1, tmp)
-                    ListBoxObjects.SetSelected(totalitems + 1, True)
+            For itemIndex = itemCount - 3 To 0 Step -1
+                If ListBoxObjects.GetSelected(itemIndex) Then
+                    movedItem = ListBoxObjects.Items.Item(itemIndex)
+                    ListBoxObjects.Items.RemoveAt(itemIndex)
+                    ListBoxObjects.Items.Insert(itemIndex + 1, movedItem)
+                    ListBoxObjects.SetSelected(itemIndex + 1, True)
                 End If
-            Next totalitems
+            Next itemIndex
 
             'Modification of the order of objects
             i = 0
-            tomove = ListBoxObjects.Items.Count
-            For totalitems = 0 To tomove - 1
-                ReDim Preserve param(i)
-                param(i) = ListBoxObjects.GetNameItem(totalitems)
+            itemCount = ListBoxObjects.Items.Count
+            For itemIndex = 0 To itemCount - 1
+                ReDim Preserve orderedNames(i)
+                orderedNames(i) = ListBoxObjects.GetNameItem(itemIndex)
                 i = i + 1
-            Next totalitems
-            .OrderObjects(param)
+            Next itemIndex
+            .OrderObjects(orderedNames)
 
             InProcess = False
 
@@ -489,8 +485,8 @@ Public Class FormToolObjects
         Dim strtext As String
         Dim pos As Object
         Dim ColorItem As System.Drawing.Color
-        Dim centerx As Integer
-        Dim centery As Integer
+        Dim drawX As Integer
+        Dim drawY As Integer
 
         Dim font As System.Drawing.Font
         ' See if the item is selected. If it is, highlight it.
@@ -518,8 +514,8 @@ Public Class FormToolObjects
         ' The thumbnail is produced on every paint of every item.
         thumbnail = m_app.m_apputil.GeneratePageThumbnail(Me.Handle, ListBoxPages.Items(e.Index))
 
-        centerx = e.Bounds.X + 1
-        centery = e.Bounds.Y + 1
+        drawX = e.Bounds.X + 1
+        drawY = e.Bounds.Y + 1
 
         'Display of the miniature
         Dim mimage As Image
@@ -533,16 +529,16 @@ Public Class FormToolObjects
         If Not mimage Is Nothing Then
             ' The image is drawn into a square as tall as the row minus 2 pixels, inset by 1
             ' pixel.
-            e.Graphics.DrawImage(mimage, New Rectangle(centerx, centery, SizeY, SizeY), 0, 0, mimage.Width, mimage.Height, GraphicsUnit.Pixel)
+            e.Graphics.DrawImage(mimage, New Rectangle(drawX, drawY, SizeY, SizeY), 0, 0, mimage.Width, mimage.Height, GraphicsUnit.Pixel)
             mimage.Dispose()
         End If
         font = New System.Drawing.Font("Arial", 8)
 
         'Shift to display of the name
-        centerx = centerx + SizeY + 5
+        drawX = drawX + SizeY + 5
         ' The text is centred vertically with the form's font. The Arial font created above is not
         ' used for drawing.
-        centery = e.Bounds.Y + (e.Bounds.Height - Me.Font.Height) / 2
+        drawY = e.Bounds.Y + (e.Bounds.Height - Me.Font.Height) / 2
         strtext = ""
         'Display of the file name of the miniature
         pos = InStrRev(Doc.m_project.filename, Path.DirectorySeparatorChar)
@@ -557,7 +553,7 @@ Public Class FormToolObjects
         SelectedBrush = New SolidBrush(ColorItem)
         e.Graphics.DrawString( _
             strtext, Me.Font, SelectedBrush, _
-            New PointF(centerx, centery))
+            New PointF(drawX, drawY))
         SelectedBrush.Dispose()
         font.Dispose()
 
