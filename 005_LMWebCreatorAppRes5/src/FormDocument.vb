@@ -135,11 +135,11 @@ Partial Public Class FormDocument
             End If
         End If
         ' add the view
-        Dim oldtab As Object = tabControl1.TabPages(tabControl1.SelectedIndex)
+        Dim newTab As Object = tabControl1.TabPages(tabControl1.SelectedIndex)
         ' Leaving the edit tab asks the kernel whether to save; 0 cancels the switch. Reselecting
         ' the last tab raises this handler again while m_lastTab is still the edit tab, and that
         ' pass puts the panel and context menu back on the edit tab.
-        If (Not m_lastTab Is Nothing) AndAlso tabEdit Is m_lastTab AndAlso Not tabEdit Is oldtab Then
+        If (Not m_lastTab Is Nothing) AndAlso tabEdit Is m_lastTab AndAlso Not tabEdit Is newTab Then
             Dim rep As Object
             rep = m_kernel.IsSave()
             If rep = 0 Then
