@@ -98,7 +98,7 @@ Public Class FormPreference
         m_prefs.Compression = NumericUpDownCompression.Text
     End Sub
 
-    Private Sub TabHistory_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TabMiscellaneous.Click
+    Private Sub TabMiscellaneous_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TabMiscellaneous.Click
 
     End Sub
 
