@@ -726,14 +726,14 @@ Public Class FormApp
         Dim i As Object
         Dim ProjectName As String
         Dim ProbableExtension As String
-        Dim currentLen As Integer
+        Dim dotPos As Integer
         Dim Extension As String = "XSC" & """"
 
         For i = 0 To filenames.Length - 1
             ' For Site.xsc the last dot is at position 5, so Mid takes 3 characters from position
             ' 6, giving xsc. A name with no dot gives InStrRev 0, so the whole name is compared.
-            currentLen = InStrRev(filenames(i), ".")
-            ProbableExtension = Mid(filenames(i), currentLen + 1, Len(filenames(i)) - currentLen)
+            dotPos = InStrRev(filenames(i), ".")
+            ProbableExtension = Mid(filenames(i), dotPos + 1, Len(filenames(i)) - dotPos)
             If ProbableExtension Is Nothing = False Then
                 ProbableExtension = UCase(ProbableExtension)
                 If ProbableExtension = "XSC" Or ProbableExtension = Extension Then
@@ -2777,8 +2777,8 @@ Public Class FormApp
         Private m_Filename As String
         Private m_formapp As FormApp
 
-        Sub New(ByVal f As FormApp, ByVal FileName As String, ByVal TruncName As String)
-            Me.m_formapp = f
+        Sub New(ByVal app As FormApp, ByVal FileName As String, ByVal TruncName As String)
+            Me.m_formapp = app
             Me.Label = TruncName
             Me.Name = TruncName
             Me.m_Filename = FileName
