@@ -206,10 +206,10 @@ Public Class FormApp
         m_apputil = New LMHypAppWRP5.CLMAppUtil
         m_apputil.Init(Application.ExecutablePath)
 
-        Dim Right As Long
+        Dim heightValue As Long
         Dim topValue As Long
-        Dim Left As Long
-        Dim Bottom As Long
+        Dim leftValue As Long
+        Dim widthValue As Long
         Dim max As Long
 
         m_preference = New LMHypAppWRP5.CLMPreference
@@ -286,14 +286,13 @@ Public Class FormApp
         'lecture de la taille et la position de la fenetre dans les prefs
         OpenFile.m_kernel = m_bidonkernel
         ' The values arrive in the order max, left, top, width, height. FormApp_SizeChanged passes
-        ' SetApplicationBound the same order. Despite their names, Bottom holds the width and
-        ' Right holds the height.
-        m_preference.GetApplicationBound(max, Left, topValue, Bottom, Right)
+        ' SetApplicationBound the same order.
+        m_preference.GetApplicationBound(max, leftValue, topValue, widthValue, heightValue)
 
-        Me.Left = Left
+        Me.Left = leftValue
         Me.Top = topValue
-        Me.Width = Bottom
-        Me.Height = Right
+        Me.Width = widthValue
+        Me.Height = heightValue
         ' The bounds are kept as saved: no font scaling when the form loads.
         Me.AutoScale = False
         ' The maximized flag is applied on first activation, not here.
@@ -362,16 +361,16 @@ Public Class FormApp
         ' Must exist before any document opens, since OpenDocument and FormApp_MdiChildActivate
         ' call into it.
         m_FormToolbarElements = New FormToolObjects(Me)
-        Dim TEMPONAME As Crownwood.Magic.Docking.Content
-        TEMPONAME = m_manager.Contents.Add(m_FormToolbarElements, m_ResMan.GetString("RES_TOOLBARTITLE"), ImageList, 0)
-        TEMPONAME.DisplaySize = New System.Drawing.Size(200, 100)
+        Dim toolContent As Crownwood.Magic.Docking.Content
+        toolContent = m_manager.Contents.Add(m_FormToolbarElements, m_ResMan.GetString("RES_TOOLBARTITLE"), ImageList, 0)
+        toolContent.DisplaySize = New System.Drawing.Size(200, 100)
 
-        TEMPONAME.CaptionBar = True
-        TEMPONAME.CloseButton = True
-        TEMPONAME.Control.BackColor = System.Drawing.SystemColors.Control
-        TEMPONAME.Control.ForeColor = System.Drawing.SystemColors.ControlText
+        toolContent.CaptionBar = True
+        toolContent.CloseButton = True
+        toolContent.Control.BackColor = System.Drawing.SystemColors.Control
+        toolContent.Control.ForeColor = System.Drawing.SystemColors.ControlText
 
-        m_manager.AddContentWithState(TEMPONAME, Crownwood.Magic.Docking.State.DockRight)
+        m_manager.AddContentWithState(toolContent, Crownwood.Magic.Docking.State.DockRight)
 
         ' Command-line projects are opened only now, after the tool window exists.
         Dim filenames As String() = GetCommandLineArgs()
@@ -502,8 +501,7 @@ Public Class FormApp
 
             SelectAllItem.Disabled = Not (iseditpage)
 
-            Dim ispastinf As Object = GetClipboardPasteInfo()
-            PasteItem.Disabled = Not (ispastinf And (isplaypage Or iseditpage))
+            PasteItem.Disabled = Not (GetClipboardPasteInfo() And (isplaypage Or iseditpage))
             LinkItem.Disabled = Not (isplaypage Or iseditpage)
             PagePropertiesItem.Disabled = Not (isplaypage Or iseditpage)
             ElementsPropertiesItem.Disabled = Not (isplaypage Or iseditpage)
@@ -550,8 +548,6 @@ Public Class FormApp
     ''' no arguments the single element is empty, and nothing opens.
     ''' </summary>
     Public Function GetCommandLineArgs() As String()
-        Dim Sep As String = " "
-
         Dim Cmd As String = Command()
         Dim Filenames(0) As String
 
@@ -615,7 +611,7 @@ Public Class FormApp
 
         Dim newitem As FileItem
 
-        Dim ob As Object
+        Dim placeholderItem As Object
 
         ' The upper bound is evaluated once, so removing index 0 that many times empties the list.
         For i = 0 To FileRecentProjectPopup.BarItems.Count - 1
@@ -647,11 +643,11 @@ Public Class FormApp
         ' A placeholder keeps the submenu from being empty. It has no click handler.
         If FileRecentProjectPopup.BarItems.Count = 0 Then
 
-            ob = New BradaFen.Windows.Forms.BarItem
-            ob.Label = m_ResMan.GetString("RES_EMPTYRECENT")
-            ob.Name = ob.Label
+            placeholderItem = New BradaFen.Windows.Forms.BarItem
+            placeholderItem.Label = m_ResMan.GetString("RES_EMPTYRECENT")
+            placeholderItem.Name = placeholderItem.Label
 
-            FileRecentProjectPopup.BarItems.Add(ob)
+            FileRecentProjectPopup.BarItems.Add(placeholderItem)
         End If
     End Sub
 
@@ -663,7 +659,7 @@ Public Class FormApp
         Dim i As Object
         Dim project As FormDocument
         Dim newchild As FormDocument
-        Dim TP As Object
+        Dim kernelObject As Object
         Dim c As Char
         Dim NewName As String
 
@@ -706,10 +702,10 @@ Public Class FormApp
             Exit Sub
         Else
             ' The kernel passes through an Object variable and is written back. Whatever
-            ' SetKenelPreference leaves in TP becomes the document's kernel.
-            TP = newchild.m_kernel
-            m_preference.SetKenelPreference(TP)
-            newchild.m_kernel = TP
+            ' SetKenelPreference leaves in kernelObject becomes the document's kernel.
+            kernelObject = newchild.m_kernel
+            m_preference.SetKenelPreference(kernelObject)
+            newchild.m_kernel = kernelObject
 
             ' The history is updated only after a successful load.
             m_preference.SetHistoryFile(ProjetName)
@@ -730,14 +726,14 @@ Public Class FormApp
         Dim i As Object
         Dim ProjectName As String
         Dim ProbableExtension As String
-        Dim currentLen As Integer
+        Dim dotPos As Integer
         Dim Extension As String = "XSC" & """"
 
         For i = 0 To filenames.Length - 1
             ' For Site.xsc the last dot is at position 5, so Mid takes 3 characters from position
             ' 6, giving xsc. A name with no dot gives InStrRev 0, so the whole name is compared.
-            currentLen = InStrRev(filenames(i), ".")
-            ProbableExtension = Mid(filenames(i), currentLen + 1, Len(filenames(i)) - currentLen)
+            dotPos = InStrRev(filenames(i), ".")
+            ProbableExtension = Mid(filenames(i), dotPos + 1, Len(filenames(i)) - dotPos)
             If ProbableExtension Is Nothing = False Then
                 ProbableExtension = UCase(ProbableExtension)
                 If ProbableExtension = "XSC" Or ProbableExtension = Extension Then
@@ -772,7 +768,7 @@ Public Class FormApp
     Public Sub PreferencesItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim PreferenceForm As FormPreference
         PreferenceForm = New FormPreference
-        Dim Temp As Object
+        Dim kernelObject As Object
         Dim child As FormDocument
         Dim i
 
@@ -786,9 +782,9 @@ Public Class FormApp
             UpdateMenuRecentProjects()
             For i = 0 To Me.MdiChildren.Length - 1
                 child = MdiChildren(i)
-                Temp = child.m_kernel
-                m_preference.SetKenelPreference(Temp)
-                child.m_kernel = Temp
+                kernelObject = child.m_kernel
+                m_preference.SetKenelPreference(kernelObject)
+                child.m_kernel = kernelObject
                 child.m_kernel.Refresh()
             Next
         End If
@@ -1366,16 +1362,16 @@ Public Class FormApp
         ' Bar state is saved first, while the bars and check items still exist.
         SaveCoolbarsState()
         m_apputil.StopHookingBackground()
-        Dim Right As Long
+        Dim heightValue As Long
+        Dim widthValue As Long
+        Dim leftValue As Long
         Dim topValue As Long
-        Dim Left As Long
-        Dim Bottom As Long
         Dim max As Long
 
         ' The bounds are read and written back in the same positions, so only the maximized flag
         ' changes here. The stored bounds themselves come from FormApp_SizeChanged and
         ' FormApp_Move.
-        m_preference.GetApplicationBound(max, Left, Bottom, topValue, Right)
+        m_preference.GetApplicationBound(max, leftValue, topValue, widthValue, heightValue)
         max = 0
         ' A window that is minimized at close is stored as not maximized.
         If Me.WindowState = FormWindowState.Maximized Then
@@ -1383,7 +1379,7 @@ Public Class FormApp
         Else
             'cas ou la fenetre etait minimisé avant de fermer
         End If
-        m_preference.SetApplicationBound(max, Left, Bottom, topValue, Right)
+        m_preference.SetApplicationBound(max, leftValue, topValue, widthValue, heightValue)
         m_preference.Save()
 
         m_diffusion.Dispose()
@@ -1562,14 +1558,14 @@ Public Class FormApp
             state = 0
         End If
 
-        Dim TP As Object
+        Dim kernelObject As Object
         m_preference.GridActive = state
 
         For i = 0 To MdiChildren.Length - 1
             child = MdiChildren(i)
-            TP = child.m_kernel
-            m_preference.SetKenelPreference(TP)
-            child.m_kernel = TP
+            kernelObject = child.m_kernel
+            m_preference.SetKenelPreference(kernelObject)
+            child.m_kernel = kernelObject
         Next
     End Sub
 
@@ -1585,14 +1581,14 @@ Public Class FormApp
             state = 0
         End If
 
-        Dim TP As Object
+        Dim kernelObject As Object
         m_preference.GridVisible = state
 
         For i = 0 To MdiChildren.Length - 1
             child = MdiChildren(i)
-            TP = child.m_kernel
-            m_preference.SetKenelPreference(TP)
-            child.m_kernel = TP
+            kernelObject = child.m_kernel
+            m_preference.SetKenelPreference(kernelObject)
+            child.m_kernel = kernelObject
             ' Repaints the play panel so the grid change shows at once.
             child.panelPlay.Refresh()
         Next
@@ -2781,15 +2777,15 @@ Public Class FormApp
         Private m_Filename As String
         Private m_formapp As FormApp
 
-        Sub New(ByVal f As FormApp, ByVal FileName As String, ByVal TruncName As String)
-            Me.m_formapp = f
+        Sub New(ByVal app As FormApp, ByVal FileName As String, ByVal TruncName As String)
+            Me.m_formapp = app
             Me.Label = TruncName
             Me.Name = TruncName
             Me.m_Filename = FileName
-            AddHandler Me.Click, AddressOf ClickDummy
+            AddHandler Me.Click, AddressOf OpenFileOnClick
         End Sub
 
-        Private Sub ClickDummy(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OpenFileOnClick(ByVal sender As Object, ByVal e As System.EventArgs)
             m_formapp.OpenDocument(m_Filename)
         End Sub
     End Class
