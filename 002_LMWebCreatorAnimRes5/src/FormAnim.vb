@@ -238,7 +238,6 @@ Public Class FormAnim
     End Sub
 
     Private Sub btnSelFromLib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelFromLib.Click
-        Dim bToolbox As Boolean = True
         Dim b_update_size As Boolean
         Dim status As Byte
         Dim strExt As String
@@ -251,7 +250,7 @@ Public Class FormAnim
         If (status <> 0) Then
             ' The technology is only guessed when the technology controls are shown, which
             ' FillAnimationTab does only when QuickTime is available.
-            If LabelTechnologie.Visible = bToolbox Then
+            If LabelTechnologie.Visible Then
                 'Set the technology
                 indexExt = InStrRev(m_anim.Filename, ".")
                 strExt = Mid(m_anim.Filename, indexExt + 1, Len(m_anim.Filename) - indexExt)
@@ -274,14 +273,13 @@ Public Class FormAnim
     Private Sub butFNSelUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butFNSelUp.Click
         Dim strExt As String
         Dim indexExt As Integer
-        Dim bToolbox As Boolean = True
         Dim b_update_size As Boolean
 
         If txtFilename.Text = "" Then b_update_size = True
 
         txtFilename.Text = OpenFile.GetAnimFile(Me, txtFilename.Text, True)
         m_anim.Filename = txtFilename.Text
-        If LabelTechnologie.Visible = bToolbox Then
+        If LabelTechnologie.Visible Then
             'Set the technology
             indexExt = InStrRev(m_anim.Filename, ".")
             strExt = Mid(m_anim.Filename, indexExt + 1, Len(m_anim.Filename) - indexExt)
@@ -378,13 +376,10 @@ err_handle:
     End Sub
 
     Private Sub chkPreview_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPreview.CheckedChanged
-        Dim obj_window As Object
-
         If m_blnInitDone = False Then Exit Sub
         If chkPreview.Checked Then
             ' The panel's native handle is passed so the preview renders inside panPreview.
-            obj_window = panPreview.Handle
-            m_anim.CreatePreviewWindow(obj_window)
+            m_anim.CreatePreviewWindow(panPreview.Handle)
         Else
             m_anim.DestroyPreviewWindow()
         End If
