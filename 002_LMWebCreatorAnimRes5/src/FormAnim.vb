@@ -348,7 +348,7 @@ Public Class FormAnim
     End Sub
 
     Private Sub txtImagesRate_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtImagesRate.Validating
-        Dim tmp As Double, ans As Integer
+        Dim secondsPerImage As Double, ans As Integer
 
         If m_blnInitDone = False Then Exit Sub
         On Error GoTo err_handle
@@ -356,11 +356,11 @@ Public Class FormAnim
         ' Text is read as seconds per frame and stored inverted: 0.5 becomes 2 frames per second.
         ' Zero is stored as 1 frame per second instead of dividing by zero. Text that CDbl cannot
         ' convert jumps to err_handle.
-        tmp = CDbl(txtImagesRate.Text)
-        If tmp = 0 Then
+        secondsPerImage = CDbl(txtImagesRate.Text)
+        If secondsPerImage = 0 Then
             m_anim.FramesBySec = 1
         Else
-            m_anim.FramesBySec = 1 / tmp
+            m_anim.FramesBySec = 1 / secondsPerImage
         End If
         Exit Sub
 
@@ -424,14 +424,14 @@ err_handle:
     Private Sub butDelImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butDelImage.Click
         Dim i As Integer
         If lbImages.SelectedIndex < 0 Then Exit Sub
-        Dim tmp As Integer = lbImages.SelectedIndex
+        Dim removedIndex As Integer = lbImages.SelectedIndex
         lbImages.Items.RemoveAt(lbImages.SelectedIndex)
         ' Selection stays at the same position, or moves to the new last item when the removed one
         ' was last; an emptied list keeps no selection.
-        If (tmp) < lbImages.Items.Count Then
-            lbImages.SelectedIndex = tmp
+        If (removedIndex) < lbImages.Items.Count Then
+            lbImages.SelectedIndex = removedIndex
         ElseIf lbImages.Items.Count > 0 Then
-            lbImages.SelectedIndex = tmp - 1
+            lbImages.SelectedIndex = removedIndex - 1
         End If
         ' When the last image is removed the array is declared with upper bound -1, which gives an
         ' empty array rather than an error.
@@ -617,14 +617,14 @@ err_handle:
     End Sub
 
     Private Sub lbImages_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbImages.MouseMove
-        Dim object_idx As Object
+        Dim itemIndex As Integer
         Dim mynode As Node
 
-        object_idx = lbImages.IndexFromPoint(e.X, e.Y)
+        itemIndex = lbImages.IndexFromPoint(e.X, e.Y)
 
         ' IndexFromPoint returns -1 when no item lies under the pointer; the tooltip then clears.
-        If object_idx >= 0 Then
-            mynode = lbImages.Items.Item(CInt(object_idx))
+        If itemIndex >= 0 Then
+            mynode = lbImages.Items.Item(itemIndex)
             ToolTipManager.SetToolTip(Me.lbImages, mynode.LongName)
         Else
             ToolTipManager.SetToolTip(Me.lbImages, "")
