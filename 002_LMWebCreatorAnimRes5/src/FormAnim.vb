@@ -575,7 +575,6 @@ err_handle:
         ' shown as 3.
         Me.lblSizeWithCompression.Text = CStr(CInt(SizeComp / 1024 + 0.5)) & " " & ResMan.GetString("KB_string")
         Me.lblSize.Text = CStr(CInt(Size / 1024 + 0.5)) & " " & ResMan.GetString("KB_string")
-        Me.lblSizeWithCompression.Text = CStr(CInt(SizeComp / 1024 + 0.5)) & " " & ResMan.GetString("KB_string")
     End Sub
 
     Private Sub RadioMicrosoft_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioMicrosoft.CheckedChanged
