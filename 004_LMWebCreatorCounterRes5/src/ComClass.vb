@@ -15,18 +15,18 @@ Public Class ComClass
 	End Sub
 
 	Public Function Execute(ByRef counterparam As Object, ByVal lang As String) As Boolean
-		Dim fvc As New FormCounter(lang)
-		fvc.m_counter = counterparam
+		Dim frmCounter As New FormCounter(lang)
+		frmCounter.m_counter = counterparam
 		' Splits a code like "de-CH" into lang "de" (characters 1–2) and slang "CH" (characters
 		' 4–5).
-		fvc.lang = Mid(lang, 1, 2)
-		fvc.slang = Mid(lang, 4, 2)
+		frmCounter.lang = Mid(lang, 1, 2)
+		frmCounter.slang = Mid(lang, 4, 2)
 		Execute = False
-		If fvc.ShowDialog = DialogResult.OK Then
+		If frmCounter.ShowDialog = DialogResult.OK Then
 			Execute = True
 		End If
-		fvc.Dispose()
-		fvc = Nothing
+		frmCounter.Dispose()
+		frmCounter = Nothing
 	End Function
 
 End Class
