@@ -238,7 +238,6 @@ Public Class FormAnim
     End Sub
 
     Private Sub btnSelFromLib_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelFromLib.Click
-        Dim bToolbox As Boolean = True
         Dim b_update_size As Boolean
         Dim status As Byte
         Dim strExt As String
@@ -251,7 +250,7 @@ Public Class FormAnim
         If (status <> 0) Then
             ' The technology is only guessed when the technology controls are shown, which
             ' FillAnimationTab does only when QuickTime is available.
-            If LabelTechnologie.Visible = bToolbox Then
+            If LabelTechnologie.Visible Then
                 'Set the technology
                 indexExt = InStrRev(m_anim.Filename, ".")
                 strExt = Mid(m_anim.Filename, indexExt + 1, Len(m_anim.Filename) - indexExt)
@@ -274,14 +273,13 @@ Public Class FormAnim
     Private Sub butFNSelUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butFNSelUp.Click
         Dim strExt As String
         Dim indexExt As Integer
-        Dim bToolbox As Boolean = True
         Dim b_update_size As Boolean
 
         If txtFilename.Text = "" Then b_update_size = True
 
         txtFilename.Text = OpenFile.GetAnimFile(Me, txtFilename.Text, True)
         m_anim.Filename = txtFilename.Text
-        If LabelTechnologie.Visible = bToolbox Then
+        If LabelTechnologie.Visible Then
             'Set the technology
             indexExt = InStrRev(m_anim.Filename, ".")
             strExt = Mid(m_anim.Filename, indexExt + 1, Len(m_anim.Filename) - indexExt)
@@ -350,7 +348,7 @@ Public Class FormAnim
     End Sub
 
     Private Sub txtImagesRate_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtImagesRate.Validating
-        Dim tmp As Double, ans As Integer
+        Dim secondsPerImage As Double, ans As Integer
 
         If m_blnInitDone = False Then Exit Sub
         On Error GoTo err_handle
@@ -358,11 +356,11 @@ Public Class FormAnim
         ' Text is read as seconds per frame and stored inverted: 0.5 becomes 2 frames per second.
         ' Zero is stored as 1 frame per second instead of dividing by zero. Text that CDbl cannot
         ' convert jumps to err_handle.
-        tmp = CDbl(txtImagesRate.Text)
-        If tmp = 0 Then
+        secondsPerImage = CDbl(txtImagesRate.Text)
+        If secondsPerImage = 0 Then
             m_anim.FramesBySec = 1
         Else
-            m_anim.FramesBySec = 1 / tmp
+            m_anim.FramesBySec = 1 / secondsPerImage
         End If
         Exit Sub
 
@@ -378,13 +376,10 @@ err_handle:
     End Sub
 
     Private Sub chkPreview_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPreview.CheckedChanged
-        Dim obj_window As Object
-
         If m_blnInitDone = False Then Exit Sub
         If chkPreview.Checked Then
             ' The panel's native handle is passed so the preview renders inside panPreview.
-            obj_window = panPreview.Handle
-            m_anim.CreatePreviewWindow(obj_window)
+            m_anim.CreatePreviewWindow(panPreview.Handle)
         Else
             m_anim.DestroyPreviewWindow()
         End If
@@ -429,14 +424,14 @@ err_handle:
     Private Sub butDelImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butDelImage.Click
         Dim i As Integer
         If lbImages.SelectedIndex < 0 Then Exit Sub
-        Dim tmp As Integer = lbImages.SelectedIndex
+        Dim removedIndex As Integer = lbImages.SelectedIndex
         lbImages.Items.RemoveAt(lbImages.SelectedIndex)
         ' Selection stays at the same position, or moves to the new last item when the removed one
         ' was last; an emptied list keeps no selection.
-        If (tmp) < lbImages.Items.Count Then
-            lbImages.SelectedIndex = tmp
+        If (removedIndex) < lbImages.Items.Count Then
+            lbImages.SelectedIndex = removedIndex
         ElseIf lbImages.Items.Count > 0 Then
-            lbImages.SelectedIndex = tmp - 1
+            lbImages.SelectedIndex = removedIndex - 1
         End If
         ' When the last image is removed the array is declared with upper bound -1, which gives an
         ' empty array rather than an error.
@@ -580,7 +575,6 @@ err_handle:
         ' shown as 3.
         Me.lblSizeWithCompression.Text = CStr(CInt(SizeComp / 1024 + 0.5)) & " " & ResMan.GetString("KB_string")
         Me.lblSize.Text = CStr(CInt(Size / 1024 + 0.5)) & " " & ResMan.GetString("KB_string")
-        Me.lblSizeWithCompression.Text = CStr(CInt(SizeComp / 1024 + 0.5)) & " " & ResMan.GetString("KB_string")
     End Sub
 
     Private Sub RadioMicrosoft_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioMicrosoft.CheckedChanged
@@ -622,14 +616,14 @@ err_handle:
     End Sub
 
     Private Sub lbImages_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbImages.MouseMove
-        Dim object_idx As Object
+        Dim itemIndex As Integer
         Dim mynode As Node
 
-        object_idx = lbImages.IndexFromPoint(e.X, e.Y)
+        itemIndex = lbImages.IndexFromPoint(e.X, e.Y)
 
         ' IndexFromPoint returns -1 when no item lies under the pointer; the tooltip then clears.
-        If object_idx >= 0 Then
-            mynode = lbImages.Items.Item(CInt(object_idx))
+        If itemIndex >= 0 Then
+            mynode = lbImages.Items.Item(itemIndex)
             ToolTipManager.SetToolTip(Me.lbImages, mynode.LongName)
         Else
             ToolTipManager.SetToolTip(Me.lbImages, "")
