@@ -11,8 +11,7 @@ namespace BradaFen.Windows.Forms {
 	#region enum BarItemsLayout enum ControlAlign enum SnapshotRestoreStep
 	public enum BarItemsLayout {
 		Horizontal,
-		Vertical,
-		Horisontal = Horizontal
+		Vertical
 	}
 
 	public enum ControlAlign {
