@@ -609,7 +609,7 @@ err_handle:
 err_handle:
         ans = MsgBox(ResMan.GetString("RES_ANIM_BAD_NB_LOOPS"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, ResMan.GetString("RES_ERROR"))
         If ans = vbCancel Then
-            txtNLoop.Undo()
+            txtNLoop.Text = m_anim.nLoop
         Else
             e.Cancel = True
         End If

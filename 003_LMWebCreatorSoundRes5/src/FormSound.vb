@@ -196,7 +196,7 @@ Public Class FormSound
 ErrorHandler:
         ret = MsgBox(ResMan.GetString("RES_SOUND_BAD_NB_LOOPS"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, ResMan.GetString("RES_ERROR"))
         If ret = MsgBoxResult.Cancel Then
-            txtNLoop.Undo()
+            txtNLoop.Text = m_sound.NLoop
         Else
             ' Cancelling validation keeps focus in the box until a valid count is typed.
             e.Cancel = True

@@ -162,10 +162,11 @@ Public Class PluginTests
                                    End Sub
             Click(f, "ButOk")
             timer.Dispose()
-            ' Cancel in the message shows the rate the element keeps.
+            ' Cancel in the messages shows the rate and loop count the element keeps.
             boxes.Add(Child(f, "txtImagesRate").Text)
+            boxes.Add(Child(f, "txtNLoop").Text)
         End Sub)
-        Assert.Equal({"Error", "Error", "1"}, boxes)
+        Assert.Equal({"Error", "Error", "1", "1"}, boxes)
         Assert.Equal(1, anim.nLoop)
         Assert.Equal(1.0, anim.FramesBySec)
     End Sub
